@@ -293,7 +293,7 @@ Public Class ClsUpdate
 
         blnRetVal = True
         c_AppInfo.AppName = Path.GetFileNameWithoutExtension(c_FullAppPath)
-        c_AppInfo.AppFolder = c_FullAppPath.Substring(0, c_FullAppPath.LastIndexOf("\"))
+        c_AppInfo.AppFolder = c_FullAppPath.Substring(0, c_FullAppPath.LastIndexOfAny("\/".ToCharArray()))
         c_AppInfo.InstallPath = c_AppInfo.AppFolder
 
         If Not c_blnSanityCheck Then                                        ' If error, nothing to do.
@@ -367,7 +367,7 @@ Public Class ClsUpdate
         ' called from inside the application, not from the updater
         ' Setup appinfo path so that update info can be stored correctly
         c_AppInfo.AppName = Path.GetFileNameWithoutExtension(c_FullAppPath)
-        c_AppInfo.AppFolder = c_FullAppPath.Substring(0, c_FullAppPath.LastIndexOf("\"))
+        c_AppInfo.AppFolder = c_FullAppPath.Substring(0, c_FullAppPath.LastIndexOfAny("\/".ToCharArray()))
         c_AppInfo.InstallPath = c_AppInfo.AppFolder
 
         If c_blnSanityCheck = True Then
@@ -446,7 +446,7 @@ Public Class ClsUpdate
         '
         ' Setup appinfo path so that update info can be stored correctly
         c_AppInfo.AppName = Path.GetFileNameWithoutExtension(c_FullAppPath)
-        c_AppInfo.AppFolder = c_FullAppPath.Substring(0, c_FullAppPath.LastIndexOf("\"))
+        c_AppInfo.AppFolder = c_FullAppPath.Substring(0, c_FullAppPath.LastIndexOfAny("\/".ToCharArray()))
         c_AppInfo.InstallPath = c_AppInfo.AppFolder
 
         If c_blnSanityCheck Then                                        ' If no error. GO
@@ -766,7 +766,7 @@ Public Class ClsUpdate
 
         ' Setup appinfo path so that update info can be stored correctly
         c_AppInfo.AppName = Path.GetFileNameWithoutExtension(c_FullAppPath)
-        c_AppInfo.AppFolder = c_FullAppPath.Substring(0, c_FullAppPath.LastIndexOf("\"))
+        c_AppInfo.AppFolder = c_FullAppPath.Substring(0, c_FullAppPath.LastIndexOfAny("\/".ToCharArray()))
         c_AppInfo.InstallPath = c_AppInfo.AppFolder
 
         Read_apps_ini()
@@ -911,7 +911,7 @@ Public Class ClsUpdate
 
         ' Setup appinfo path so that update info can be stored correctly
 
-        c_AppInfo.AppFolder = c_FullAppPath.Substring(0, c_FullAppPath.LastIndexOf("\"))
+        c_AppInfo.AppFolder = c_FullAppPath.Substring(0, c_FullAppPath.LastIndexOfAny("\/".ToCharArray()))
         c_AppInfo.InstallPath = c_AppInfo.AppFolder
 
         If c_URL = "" Then      ' no download url can be found, exit, no update check possible

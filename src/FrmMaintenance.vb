@@ -10,7 +10,7 @@ Public Class FrmMaintenance
         ' Only the zoom range is read back from the form; the area is the one set on load.
         ZoomMin = NudZoomMin.Value
         ZoomMax = NudZoomMax.Value
-        FetchTiles(dblLatTL, dblLonTL, dblLatBR, dblLonBR, ZoomMin, ZoomMax, True)
+        FetchTiles(dblLatTL, dblLonTL, dblLatBR, dblLonBR, ZoomMin, ZoomMax)
         TxtStatus.Text = vbCrLf & "Finished!"
     End Sub
 

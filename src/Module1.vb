@@ -8,24 +8,24 @@ Module Module1
     ''' 200 lies 0.1 east of TL_Lon.
     ''' </summary>
     Public Function map_X_to_Lon(ByVal TL_Lon As Double, ByVal BR_Lon As Double, ByVal X As Integer) As Double
-        Dim dblStep As Double = modOSM.Delta_Lon / My.Forms.frmMap.pboxWidth
+        Dim dblStep As Double = modOSM.Delta_Lon / My.Forms.frmMap.get_pboxWidth()
 
         If TL_Lon < BR_Lon Then
             Return TL_Lon + (X * dblStep)
         Else
-            Return (My.Forms.frmMap.pboxWidth - X) * dblStep
+            Return (My.Forms.frmMap.get_pboxWidth() - X) * dblStep
         End If
     End Function
 
     Public Function map_Y_to_Lat(ByVal TL_Lat As Double, ByVal BR_Lat As Double, ByVal Y As Integer) As Double
-        Dim dblStep As Double = modOSM.Delta_Lat / My.Forms.frmMap.pboxHeight
+        Dim dblStep As Double = modOSM.Delta_Lat / My.Forms.frmMap.get_pboxHeight()
 
         If TL_Lat < BR_Lat Then
             Return TL_Lat + (Y * dblStep)
         Else
             ' Counts up from BR_Lat, so the bottom row is BR_Lat: with Delta_Lat 1, height 500 and
             ' BR_Lat 51, Y = 100 gives 51 + 400 × 0.002 = 51.8.
-            Return BR_Lat + ((My.Forms.frmMap.pboxHeight - Y) * dblStep)
+            Return BR_Lat + ((My.Forms.frmMap.get_pboxHeight() - Y) * dblStep)
         End If
     End Function
 

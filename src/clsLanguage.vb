@@ -43,6 +43,15 @@ Public Class ClsLanguage
         ReadLanguage(c_CurrentLanguage)
         SaveLastUsedLanguage()
     End Sub
+    ''' <summary>
+    ''' Lists the .lf files in the language folder beside the program; the language is chosen later.
+    ''' </summary>
+    Public Sub New()
+        ReDim languages(0)
+        c_Translators = ""
+        c_LanguageFolder = Application.StartupPath & "\language"
+        c_Status = Get_languages()
+    End Sub
     Public ReadOnly Property Status As Boolean
         Get
             Return c_Status
@@ -68,7 +77,7 @@ Public Class ClsLanguage
 
         End Get
     End Property
-    Public ReadOnly Property Num_Errors() As Integer
+    Public ReadOnly Property Translate_errors() As Integer
         Get
             Return c_NumErrors
 
@@ -106,7 +115,7 @@ Public Class ClsLanguage
 
     End Sub
     Public Sub SaveLastUsedLanguage()
-        Dim Inifilex As New IniFile(cThisApp.IniFilePath)
+        Dim Inifilex As New IniFile(cThisApp.strIniFilePath)
         Inifilex.WriteString("Language", "LastUsed", c_CurrentLanguage)
     End Sub
     Private Function Get_languages() As Boolean
@@ -569,7 +578,7 @@ exit_point:
 
         End If
     End Sub
-    Public ReadOnly Property Translate_Text(strKey As String,
+    Public ReadOnly Property Translate(strKey As String,
                                       Optional ByVal Text1 As String = "",
                                       Optional ByVal Text2 As String = "",
                                       Optional ByVal Text3 As String = "") As String
@@ -766,7 +775,7 @@ exit_point:
         strMessage = TimeStamp() & " - " & Severity & " - " & Message
         If Fsnew Then strMessage =
                 "###########################################################################" & vbCrLf &
-                "# logfile of app " & cThisApp.Title & vbCrLf &
+                "# logfile of app " & cThisApp.strTitle & vbCrLf &
                 "# logfile started at " & TimeStamp() & vbCrLf &
                 "###########################################################################" & vbCrLf &
                 strMessage

@@ -398,7 +398,7 @@ Module mod_AppConfig
         ' the version, so "…\Company\Product\<version>" becomes "…\Company\Product" and the INI
         ' file and logs are shared across versions.
         strPath = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData
-        strPath = strPath.Substring(0, strPath.LastIndexOf("\"))
+        strPath = strPath.Substring(0, strPath.LastIndexOfAny("\/".ToCharArray()))
         Return strPath
 
     End Function
