@@ -45,8 +45,12 @@ Module Module1
         ' The connection flags written to desc are discarded; only the Boolean result is used.
         Dim desc As Integer
 
-        ' ----- Check the network connection.
-        Internet = InternetGetConnectedState(desc, 0&)
+        ' ----- Check the network connection; without wininet.dll ask the framework.
+        Try
+            Internet = InternetGetConnectedState(desc, 0&)
+        Catch ex As DllNotFoundException
+            Internet = My.Computer.Network.IsAvailable
+        End Try
 
     End Function
     <DllImport("wininet.dll", EntryPoint:="InternetGetConnectedState", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> _

@@ -232,6 +232,7 @@ Module modOSM
             ' Download OSM tile from tile server into local folder
             ' ----------------------------------------------------------
             Try
+                Directory.CreateDirectory(Microsoft.VisualBasic.Left(tile_Path(xtile, ytile, zoom, False), InStrRev(tile_Path(xtile, ytile, zoom, False), "\") - 1))
                 My.Computer.Network.DownloadFile(tile_URL(xtile, ytile, zoom), tile_Path(xtile, ytile, zoom, False))
             Catch ex As Exception
                 Log(strTileStatusText & "  error downloading " & ex.Message, "E")
@@ -251,8 +252,10 @@ Module modOSM
                     intFetchedNotAvailable = intFetchedNotAvailable + 1
                     get_tile_server = TileStatus_Enum.Download_Error
                 Else
-                    Dim newImage As Bitmap = New Bitmap(tile_Path(xtile, ytile, zoom, False))
+                    Dim fsTile As New FileStream(tile_Path(xtile, ytile, zoom, False), FileMode.Open, FileAccess.Read)
+                    Dim newImage As Bitmap = New Bitmap(fsTile)
                     Dim imageSize As Size = newImage.Size
+                    fsTile.Close()
                     ' Only an image of exactly 254 x 254 pixels is taken as the server's blocking
                     ' reply instead of a map tile. The file stays where it was downloaded.
                     If imageSize.Height = 254 And imageSize.Width = 254 Then
@@ -602,7 +605,7 @@ Optional ByVal Magnify As Integer = 0 _
             For intTileY As Integer = intTile_TL_Y To intTile_BR_Y  ' top to bottom
 
                 ' The placeholder PNG files must exist in the application folder, because
-                ' Image.FromFile throws when the file is missing.
+                ' opening a missing file throws.
                 Select Case get_tile(intTileX, intTileY, zoom_OSM)
                     Case TileStatus_Enum.TileFromLocal, TileStatus_Enum.Download_Successfull
                         strFileName = tile_Path(intTileX, intTileY, zoom_OSM, True)
@@ -619,7 +622,9 @@ Optional ByVal Magnify As Integer = 0 _
                 End Select
                 ' stitch all of them together in the output bitmap
                 ' -------------------------------------------------------
-                bitmap_FromFile = Image.FromFile(strFileName)
+                Dim fsTile As New FileStream(strFileName, FileMode.Open, FileAccess.Read)
+                bitmap_FromFile = Image.FromStream(fsTile)
+                fsTile.Close()
                 ' Each tile is placed by its offset from the top-left tile, e.g. second column and
                 ' third row at (256, 512).
                 gr_stitch.DrawImage(bitmap_FromFile, New Point((Math.Abs(intTileX - intTile_TL_X)) * 256, (Math.Abs(intTileY - intTile_TL_Y)) * 256))
@@ -741,7 +746,9 @@ Optional ByVal Magnify As Integer = 0 _
         gr_draw_rot.Dispose()
         Try
             ' A failed save is only logged, and the caller gets no sign of it.
-            myImage.Save(mapfilename, Imaging.ImageFormat.Gif)
+            Dim fsMap As New FileStream(mapfilename, FileMode.Create)
+            myImage.Save(fsMap, Imaging.ImageFormat.Gif)
+            fsMap.Close()
         Catch ex As Exception
             Log(" Error saving map image " & ex.Message, "E")
         End Try

@@ -47,6 +47,46 @@ Friend Module Helpers
         Return Process.Start(psi)
     End Function
 
+    ''' <summary>
+    ''' Starts the tile server stand-in on a free port of 127.0.0.1; Requests collects the request
+    ''' lines it prints.
+    ''' </summary>
+    Public Function StartTileServer(ByRef Port As Integer, ByVal Requests As List(Of String)) As Process
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Dim psi As New ProcessStartInfo("mono", """" & AppFolder & "/TileServer.exe"" " & Port) With {
+            .UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim p As Process = Process.Start(psi)
+        AddHandler p.OutputDataReceived, Sub(sender, e)
+                                             If e.Data IsNot Nothing Then SyncLock Requests : Requests.Add(e.Data) : End SyncLock
+                                         End Sub
+        p.BeginOutputReadLine()
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        Do While sw.ElapsedMilliseconds < 10000
+            SyncLock Requests
+                If Requests.Count > 0 Then Exit Do
+            End SyncLock
+            Threading.Thread.Sleep(50)
+        Loop
+        Return p
+    End Function
+
+    ''' <summary>
+    ''' Writes the program's INI with the tile folder and the tile server it is to use.
+    ''' </summary>
+    Public Sub WriteProgramIni(ByVal TileFolder As String, ByVal TileServerUrl As String)
+        Directory.CreateDirectory(DataFolder)
+        File.WriteAllText(IniPath, "[OpenStreetMap]" & vbLf & "OSM_URL=" & TileServerUrl & vbLf & "OSM_LocalPath=" & TileFolder & vbLf)
+    End Sub
+
+    Public Function NewTempFolder() As String
+        Dim strFolder As String = Path.Combine(Path.GetTempPath(), "osm_maptool_test_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(strFolder)
+        Return strFolder
+    End Function
+
     Public Sub EndProgram(ByVal p As Process)
         If Not p.HasExited Then p.Kill()
         p.WaitForExit()
