@@ -48,15 +48,17 @@ Friend Module Helpers
     End Function
 
     ''' <summary>
-    ''' Starts the tile server stand-in on a free port of 127.0.0.1; Requests collects the request
-    ''' lines it prints.
+    ''' Starts the web stand-in on 127.0.0.1, at a free port unless one is given; Requests collects
+    ''' the request lines it prints.
     ''' </summary>
-    Public Function StartTileServer(ByRef Port As Integer, ByVal Requests As List(Of String)) As Process
-        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        probe.Start()
-        Port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
-        probe.Stop()
-        Dim psi As New ProcessStartInfo("mono", """" & AppFolder & "/TileServer.exe"" " & Port) With {
+    Public Function StartTileServer(ByRef Port As Integer, ByVal Requests As List(Of String), Optional ByVal SiteFolder As String = "") As Process
+        If Port = 0 Then
+            Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            probe.Start()
+            Port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+            probe.Stop()
+        End If
+        Dim psi As New ProcessStartInfo("mono", """" & AppFolder & "/TileServer.exe"" " & Port & If(SiteFolder = "", "", " """ & SiteFolder & """")) With {
             .UseShellExecute = False, .RedirectStandardOutput = True}
         Dim p As Process = Process.Start(psi)
         AddHandler p.OutputDataReceived, Sub(sender, e)

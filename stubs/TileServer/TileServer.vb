@@ -1,14 +1,19 @@
-' Stand-in for the OpenStreetMap tile server, for tries and tests on this machine only.
-' Usage: mono TileServer.exe <port>
+' Stand-in for the OpenStreetMap tile server and for the maker's download site, for tries and
+' tests on this machine only. Usage: mono TileServer.exe <port> [site folder]
 ' Listens on 127.0.0.1:<port> and answers GET .../{z}/{x}/{y}.png with a 256x256 PNG drawn from
-' z, x and y (the tile's numbers on a colour computed from them), 404 for any other path.
-' Every request line is printed on standard output.
+' z, x and y (the tile's numbers on a colour computed from them), GET .../<name> with the file of
+' that name in the site folder (default: beside this program, where update_info3.txt and the
+' installer stand-in are), a request for another host (as a proxy receives it) with a short page,
+' and 404 for anything else. Every request line is printed on standard output.
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text.RegularExpressions
 
 Module TileServer
+    Private SiteFolder As String = AppDomain.CurrentDomain.BaseDirectory
+
     Sub Main(ByVal args As String())
+        If args.Length > 1 Then SiteFolder = args(1)
         Dim listener As New TcpListener(IPAddress.Loopback, CInt(args(0)))
         listener.Start()
         Console.WriteLine("listening on http://127.0.0.1:" & args(0) & "/")
@@ -33,8 +38,15 @@ Module TileServer
         ' A proxy receives an absolute URL: keep only its path.
         Dim strPath As String = Regex.Replace(parts(1), "^https?://[^/]+", "")
         Dim m As Match = Regex.Match(strPath, "/(\d+)/(\d+)/(\d+)\.png$")
-        If parts(0) = "GET" AndAlso m.Success Then
+        Dim strFile As String = Path.Combine(SiteFolder, Path.GetFileName(strPath))
+        If parts(0) <> "GET" Then
+            Send(stream, "404 Not Found", "text/plain", Text.Encoding.ASCII.GetBytes("not found"))
+        ElseIf m.Success Then
             Send(stream, "200 OK", "image/png", DrawTile(CInt(m.Groups(1).Value), CInt(m.Groups(2).Value), CInt(m.Groups(3).Value)))
+        ElseIf Path.GetFileName(strPath) <> "" AndAlso File.Exists(strFile) Then
+            Send(stream, "200 OK", "application/octet-stream", File.ReadAllBytes(strFile))
+        ElseIf Regex.IsMatch(parts(1), "^https?://") AndAlso Not Regex.IsMatch(parts(1), "^https?://(127\.0\.0\.1|localhost)[:/]") Then
+            Send(stream, "200 OK", "text/html", Text.Encoding.ASCII.GetBytes("<html><body>stand-in page</body></html>"))
         Else
             Send(stream, "404 Not Found", "text/plain", Text.Encoding.ASCII.GetBytes("not found"))
         End If

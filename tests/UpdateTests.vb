@@ -1,0 +1,97 @@
+''' <summary>
+''' The update check against the download site stand-in (stubs/TileServer) and the installer
+''' stand-in (stubs/Installer), which notes each run in installer_ran.txt in the temp folder.
+''' </summary>
+Public Class UpdateTests
+    Implements IDisposable
+
+    Private ReadOnly Requests As New List(Of String)
+    Private ReadOnly Site As Process
+    Private ReadOnly SiteFolder As String = NewTempFolder()
+    Private ReadOnly InstallerLog As String = Path.Combine(Path.GetTempPath(), "installer_ran.txt")
+    Private Shared Port As Integer
+
+    Public Sub New()
+        File.Copy(Path.Combine(AppFolder, "installer.exe"), Path.Combine(SiteFolder, "installer.exe"))
+        File.Delete(InstallerLog)
+        ' WebClient reads http_proxy once per process, so every test keeps the first free port.
+        Site = StartTileServer(Port, Requests, SiteFolder)
+        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & Port & "/")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        EndProgram(Site)
+    End Sub
+
+    Private Sub PublishVersion(ByVal strVersion As String)
+        File.WriteAllText(Path.Combine(SiteFolder, "update_info3.txt"), "[Application_OSM_Maptool]" & vbLf & "Name=OSM_Maptool" & vbLf & "Available_Version=" & strVersion & vbLf & "InstallFile=installer.exe" & vbLf)
+    End Sub
+
+    Private Function StartWithDownloadSite() As Process
+        Return StartProgram("", New Dictionary(Of String, String) From {
+            {"VELSAVIO_DOWNLOAD", "http://127.0.0.1:" & Port & "/downloads/beta"}, {"http_proxy", "http://127.0.0.1:" & Port & "/"}})
+    End Function
+
+    Private Function Requested(ByVal strName As String) As Boolean
+        SyncLock Requests
+            Return Requests.Any(Function(l) l.Contains(strName))
+        End SyncLock
+    End Function
+
+    <Fact>
+    Public Sub ProgramStartsInstallerOfNewerVersionWithItsPath()
+        PublishVersion("9.0.0")
+        Dim p As Process = StartWithDownloadSite()
+        Try
+            Dim sw As Stopwatch = Stopwatch.StartNew()
+            Do Until File.Exists(InstallerLog) OrElse sw.ElapsedMilliseconds > 30000
+                Threading.Thread.Sleep(200)
+            Loop
+            Assert.Equal("installer ran with: " & AppFolder & "/OSM_Maptool.exe", File.ReadAllText(InstallerLog).Trim())
+        Finally
+            EndProgram(p)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WithoutUpdateInfoNoInstallerAndProgramGoesOn()
+        Dim p As Process = StartWithDownloadSite()
+        Try
+            Threading.Thread.Sleep(10000)
+            Assert.True(Requested("update_info3.txt"), "the update check did not run")
+            Assert.False(p.HasExited, "the program ended")
+        Finally
+            EndProgram(p)
+        End Try
+        Assert.False(Requested("installer.exe"))
+        Assert.False(File.Exists(InstallerLog))
+    End Sub
+
+    ''' <summary>
+    ''' Through ClsUpdate as check4update sets it up. The exe's version is 1.0.0.0; a published
+    ''' version of 3 or 4 parts is compared, anything else is refused.
+    ''' </summary>
+    <Theory>
+    <InlineData("9.0.0.1", True, "")>
+    <InlineData("1.0.0", False, "")>
+    <InlineData("1.0.0.0", False, "")>
+    <InlineData("0.9.9", False, "")>
+    <InlineData("9.0", False, "invalid version 9.0")>
+    <InlineData("9.0.0.0.0", False, "invalid version 9.0.0.0.0")>
+    Public Sub PublishedVersionDecidesTheInstall(ByVal strVersion As String, ByVal blnInstall As Boolean, ByVal strError As String)
+        PublishVersion(strVersion)
+        Dim QQ As New ClsUpdate() With {.AppPath = Path.Combine(AppFolder, "OSM_Maptool.exe"), .Interactive = False, .DownloadURL = "http://127.0.0.1:" & Port & "/downloads/beta"}
+        QQ.Process()
+        Assert.True(Requested("update_info3.txt"))
+        Assert.Equal(blnInstall, Requested("installer.exe"))
+        Assert.Equal(blnInstall, QQ.UpdateAvailable)
+        Assert.StartsWith(strError, QQ.ErrorMessage)
+        If blnInstall Then
+            Dim sw As Stopwatch = Stopwatch.StartNew()
+            Do Until File.Exists(InstallerLog) OrElse sw.ElapsedMilliseconds > 10000
+                Threading.Thread.Sleep(100)
+            Loop
+            Assert.Contains(AppFolder & "/OSM_Maptool.exe", File.ReadAllText(InstallerLog))
+        End If
+    End Sub
+End Class
