@@ -221,7 +221,7 @@ Public Class frmConfig
 
     Private Sub btnOpenLogfileFolder_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenLogfileFolder.Click
         Try
-            System.Diagnostics.Process.Start("explorer.exe", cThisApp.strLogFileFolder)
+            System.Diagnostics.Process.Start("explorer.exe", """" & cThisApp.strLogFileFolder & """")
         Catch ex As Exception
             MsgBox("Can not open the logfile folder : " & cThisApp.strLogFileFolder & vbCrLf & ex.Message, MsgBoxStyle.Critical, cThisApp.strTitle & " , Error")
         End Try
@@ -403,7 +403,7 @@ Public Class frmConfig
 
     Private Sub OpenLogfileFolderToolStripMenuItem_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenLogfileFolderToolStripMenuItem.Click
         Try
-            System.Diagnostics.Process.Start("explorer.exe", cThisApp.strLogFileFolder)
+            System.Diagnostics.Process.Start("explorer.exe", """" & cThisApp.strLogFileFolder & """")
         Catch ex As Exception
             MsgBox("Can not open the logfile folder : " & cThisApp.strLogFileFolder & vbCrLf & ex.Message, MsgBoxStyle.Critical, cThisApp.strTitle & " , Error")
 

@@ -9,14 +9,14 @@ Friend Module Helpers
     Public ReadOnly IniPath As String = DataFolder & "/OSM_Maptool.ini"
 
     ''' <summary>
-    ''' In a test, Application.StartupPath is the test host's folder: the language files go there
-    ''' before mod_AppConfig first lists them.
+    ''' In a test, Application.StartupPath is the test host's folder: the language files and the
+    ''' placeholder tiles go there before mod_AppConfig first lists them.
     ''' </summary>
-    Public Sub PutLanguageFilesBesideTestHost()
-        Dim strTarget As String = Path.Combine(Windows.Forms.Application.StartupPath, "language")
-        Directory.CreateDirectory(strTarget)
-        For Each strFile As String In Directory.GetFiles(Path.Combine(AppFolder, "language"))
-            If Not File.Exists(Path.Combine(strTarget, Path.GetFileName(strFile))) Then File.Copy(strFile, Path.Combine(strTarget, Path.GetFileName(strFile)))
+    Public Sub PutProgramFilesBesideTestHost()
+        Directory.CreateDirectory(Path.Combine(Windows.Forms.Application.StartupPath, "language"))
+        For Each strFile As String In Directory.GetFiles(Path.Combine(AppFolder, "language")).Concat(Directory.GetFiles(AppFolder, "*.png"))
+            Dim strTarget As String = Path.Combine(Windows.Forms.Application.StartupPath, strFile.Substring(AppFolder.Length + 1))
+            If Not File.Exists(strTarget) Then File.Copy(strFile, strTarget)
         Next
     End Sub
 
@@ -37,7 +37,7 @@ Friend Module Helpers
 
     Public Function StartProgram(ByVal Arguments As String, Optional ByVal Environment As Dictionary(Of String, String) = Nothing) As Process
         Dim psi As New ProcessStartInfo("mono", """" & AppFolder & "/OSM_Maptool.exe"" " & Arguments) With {
-            .UseShellExecute = False, .WorkingDirectory = AppFolder}
+            .UseShellExecute = False, .WorkingDirectory = AppFolder, .RedirectStandardOutput = True}
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         If Environment IsNot Nothing Then
             For Each kv In Environment
@@ -88,6 +88,92 @@ Friend Module Helpers
         Directory.CreateDirectory(strFolder)
         Return strFolder
     End Function
+
+    ''' <summary>
+    ''' Runs the action; the first dialog of that type it opens (a message box unless named) is
+    ''' answered with the button of that text. Returns the dialog's caption and text, or Nothing.
+    ''' </summary>
+    Public Function AnswerDialog(ByVal strButton As String, ByVal action As Action, Optional ByVal strDialogType As String = "MessageBoxForm") As String
+        Dim strSeen As String = Nothing
+        Dim t As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList()
+                                   If f.GetType().Name = strDialogType AndAlso strSeen Is Nothing Then
+                                       Dim fi As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                       strSeen = f.Text & ": " & If(fi Is Nothing, "", CStr(fi.GetValue(f)))
+                                       FindButton(f, strButton).PerformClick()
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        action()
+        t.Stop()
+        Return strSeen
+    End Function
+
+    Private Function FindButton(ByVal parent As Windows.Forms.Control, ByVal strText As String) As Windows.Forms.Button
+        For Each c As Windows.Forms.Control In parent.Controls
+            If TypeOf c Is Windows.Forms.Button AndAlso c.Text.Replace("&", "") = strText Then Return CType(c, Windows.Forms.Button)
+            Dim b As Windows.Forms.Button = FindButton(c, strText)
+            If b IsNot Nothing Then Return b
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Clicks the screen of the test's Xvfb display (1280x1024, no window manager) at x, y.
+    ''' </summary>
+    Public Sub ClickScreen(ByVal x As Integer, ByVal y As Integer)
+        Process.Start("xdotool", "mousemove " & x & " " & y & " click 1").WaitForExit()
+        Threading.Thread.Sleep(1000)
+    End Sub
+
+    ''' <summary>
+    ''' Waits until the log written since intLogLength holds the text.
+    ''' </summary>
+    Public Function WaitForLog(ByVal intLogLength As Integer, ByVal strText As String) As Boolean
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        Do Until TodaysLog().Length > intLogLength AndAlso TodaysLog().Substring(intLogLength).Contains(strText)
+            If sw.ElapsedMilliseconds > 30000 Then Return False
+            Threading.Thread.Sleep(200)
+        Loop
+        Return True
+    End Function
+
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Function XOpenDisplay(ByVal name As IntPtr) As IntPtr
+    End Function
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Function XInternAtom(ByVal display As IntPtr, ByVal name As String, ByVal onlyIfExists As Boolean) As IntPtr
+    End Function
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Function XSendEvent(ByVal display As IntPtr, ByVal window As IntPtr, ByVal propagate As Boolean, ByVal mask As IntPtr, ByVal xevent As IntPtr()) As Integer
+    End Function
+    <Runtime.InteropServices.DllImport("libX11.so.6")>
+    Private Function XCloseDisplay(ByVal display As IntPtr) As Integer
+    End Function
+
+    ''' <summary>
+    ''' Asks the last window whose name starts so to close, as a window manager's close button does
+    ''' (a WM_DELETE_WINDOW client message); Xvfb has no window manager.
+    ''' </summary>
+    Public Sub CloseWindow(ByVal strName As String)
+        Dim psi As New ProcessStartInfo("xdotool", "search --name """ & strName & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim p As Process = Process.Start(psi)
+        Dim window As New IntPtr(CLng(p.StandardOutput.ReadToEnd().Trim().Split(CChar(vbLf)).Last()))
+        Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+        ' An XClientMessageEvent: type, serial, send_event, display, window, message_type, format, data.
+        Dim xevent As IntPtr() = New IntPtr(23) {}
+        xevent(0) = New IntPtr(33)
+        xevent(2) = New IntPtr(1)
+        xevent(3) = display
+        xevent(4) = window
+        xevent(5) = XInternAtom(display, "WM_PROTOCOLS", False)
+        xevent(6) = New IntPtr(32)
+        xevent(7) = XInternAtom(display, "WM_DELETE_WINDOW", False)
+        XSendEvent(display, window, False, IntPtr.Zero, xevent)
+        XCloseDisplay(display)
+    End Sub
 
     Public Sub EndProgram(ByVal p As Process)
         If Not p.HasExited Then p.Kill()

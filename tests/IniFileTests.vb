@@ -5,7 +5,7 @@ Public Class IniFileTests
     Private ReadOnly strIni As String = Path.Combine(Path.GetTempPath(), "osm_maptool_test_" & Guid.NewGuid().ToString("N") & ".ini")
 
     Public Sub New()
-        PutLanguageFilesBesideTestHost()
+        PutProgramFilesBesideTestHost()
         UseIniFile(strIni)
     End Sub
 

@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class MapRuleTests
     Public Sub New()
-        PutLanguageFilesBesideTestHost()
+        PutProgramFilesBesideTestHost()
     End Sub
 
     <Fact>

@@ -9,17 +9,19 @@ Public Class UpdateTests
     Private ReadOnly Site As Process
     Private ReadOnly SiteFolder As String = NewTempFolder()
     Private ReadOnly InstallerLog As String = Path.Combine(Path.GetTempPath(), "installer_ran.txt")
-    Private Shared Port As Integer
+    Private ReadOnly ProxyBefore As Net.IWebProxy = Net.WebRequest.DefaultWebProxy
+    Private Port As Integer
 
     Public Sub New()
         File.Copy(Path.Combine(AppFolder, "installer.exe"), Path.Combine(SiteFolder, "installer.exe"))
         File.Delete(InstallerLog)
-        ' WebClient reads http_proxy once per process, so every test keeps the first free port.
         Site = StartTileServer(Port, Requests, SiteFolder)
-        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & Port & "/")
+        ' What http_proxy sets for the program, for the checks in this process.
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:" & Port & "/")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        Net.WebRequest.DefaultWebProxy = ProxyBefore
         EndProgram(Site)
     End Sub
 
