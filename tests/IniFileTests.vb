@@ -11,6 +11,8 @@ Public Class IniFileTests
 
     <Fact>
     Public Sub WrittenSettingsReadBackTheSame()
+        ' MapOpacity is not kept in the INI.
+        OSM_settings = New OSM_Struct
         OSM_settings.OSM_URL = "http://127.0.0.1:8080/"
         OSM_settings.OSM_LocalPath = "/tmp/tiles"
         OSM_settings.max_zoom = 15
