@@ -20,8 +20,8 @@ Public Class CommandLineTests
         EndProgram(TileServer)
     End Sub
 
-    Private Function MapRequest(ByVal strFolder As String, Optional ByVal strExtra As String = "") As String
-        Return """UIView32Mapserver&version=2.0.1&filename=" & strFolder & "/b.gif&width=600&height=400&lat1=52.0&lon1=4&lat2=51.5&lon2=5.0&magnify=0" & strExtra & """"
+    Private Function MapRequest(ByVal strFolder As String) As String
+        Return """UIView32Mapserver&version=2.0.1&filename=" & strFolder & "/b.gif&width=600&height=400&lat1=52.0&lon1=4&lat2=51.5&lon2=5.0&magnify=0"""
     End Function
 
     Private Sub RunJob()
@@ -59,13 +59,12 @@ Public Class CommandLineTests
     End Sub
 
     <Theory>
-    <InlineData("/no/such/folder", "", "Parameter filename : Folder /no/such/folder does not exist.")>
+    <InlineData("/no/such/folder", "&magnify=0", "Parameter filename : Folder /no/such/folder does not exist.")>
     <InlineData("", "&colour=red", " unknown parameter colour")>
     Public Sub BadParameterIsLoggedAndNoMapIsWritten(ByVal strFolder As String, ByVal strExtra As String, ByVal strError As String)
         If strFolder = "" Then strFolder = OutFolder
         ' The extra parameter replaces magnify, so the count of ten stays.
         Dim strRequest As String = MapRequest(strFolder).Replace("&magnify=0", strExtra)
-        If strExtra = "" Then strRequest = MapRequest(strFolder)
         Dim intLogLength As Integer = TodaysLog().Length
         Dim p As Process = StartProgram(strRequest)
         Try

@@ -43,7 +43,7 @@ Module TileServer
             Send(stream, "404 Not Found", "text/plain", Text.Encoding.ASCII.GetBytes("not found"))
         ElseIf m.Success Then
             Send(stream, "200 OK", "image/png", DrawTile(CInt(m.Groups(1).Value), CInt(m.Groups(2).Value), CInt(m.Groups(3).Value)))
-        ElseIf Path.GetFileName(strPath) <> "" AndAlso File.Exists(strFile) Then
+        ElseIf File.Exists(strFile) Then
             Send(stream, "200 OK", "application/octet-stream", File.ReadAllBytes(strFile))
         ElseIf Regex.IsMatch(parts(1), "^https?://") AndAlso Not Regex.IsMatch(parts(1), "^https?://(127\.0\.0\.1|localhost)[:/]") Then
             Send(stream, "200 OK", "text/html", Text.Encoding.ASCII.GetBytes("<html><body>stand-in page</body></html>"))
@@ -52,7 +52,7 @@ Module TileServer
         End If
     End Sub
 
-    Public Sub Send(ByVal stream As NetworkStream, ByVal strStatus As String, ByVal strType As String, ByVal body As Byte())
+    Private Sub Send(ByVal stream As NetworkStream, ByVal strStatus As String, ByVal strType As String, ByVal body As Byte())
         Dim header As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.0 " & strStatus & vbCrLf & "Content-Type: " & strType & vbCrLf & "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
         stream.Write(header, 0, header.Length)
         stream.Write(body, 0, body.Length)
