@@ -76,6 +76,7 @@ Public Class ScreenTests
         Assert.Equal(15, ini.GetInteger("OpenStreetMap", "Max_Zoom", 0))
         Assert.True(ini.GetBoolean("App", "DetailedLogging", False))
         ' The next start of the program reads the same INI back.
+        Directory.CreateDirectory(DataFolder)
         File.Copy(cThisApp.strIniFilePath, IniPath, True)
         Dim intLogLength As Integer = TodaysLog().Length
         Dim p As Process = StartProgram("")
