@@ -227,6 +227,10 @@ Module Module1
         arv = bvers(0).ToString()
         brv = bvers(1).ToString()
         crv = bvers(2).ToString()
+        If avers.Count() > 3 Then
+            dlv = avers(3)
+            drv = bvers(3)
+        End If
 
         ' Check if the version is set at all like (0.0.0.0)
         If alv = -1 Then
@@ -243,7 +247,8 @@ Module Module1
                     If crv > clv Then
                         FuncResult = -1
                     ElseIf crv = clv Then
-                        FuncResult = 0
+                        ' The fourth part, if any, decides: "1.0.0.1" against "1.0.0.2" gives -1.
+                        FuncResult = Math.Sign(dlv - drv)
                     Else
                         FuncResult = 1
                     End If

@@ -243,23 +243,26 @@ Module modOSM
             If File.Exists(tile_Path(xtile, ytile, zoom, False)) Then
 
                 ' A missing file means the download threw, and a zero-length file is treated as
-                ' unavailable. Both count as not available and return Download_Error.
+                ' unavailable and removed. Both count as not available and return Download_Error.
                 Dim fileinfo As System.IO.FileInfo
                 fileinfo = My.Computer.FileSystem.GetFileInfo(tile_Path(xtile, ytile, zoom, False))
 
                 If fileinfo.Length = 0 Then
                     Log("File is " & fileinfo.Length & " bytes.", "I")
+                    File.Delete(tile_Path(xtile, ytile, zoom, False))
                     intFetchedNotAvailable = intFetchedNotAvailable + 1
                     get_tile_server = TileStatus_Enum.Download_Error
                 Else
                     Dim fsTile As New FileStream(tile_Path(xtile, ytile, zoom, False), FileMode.Open, FileAccess.Read)
                     Dim newImage As Bitmap = New Bitmap(fsTile)
                     Dim imageSize As Size = newImage.Size
+                    newImage.Dispose()
                     fsTile.Close()
                     ' Only an image of exactly 254 x 254 pixels is taken as the server's blocking
-                    ' reply instead of a map tile. The file stays where it was downloaded.
+                    ' reply instead of a map tile. It is removed, so it is not kept as the tile.
                     If imageSize.Height = 254 And imageSize.Width = 254 Then
                         Log(strTileStatusText & "  tile size is 254 * 254 ; Download blocked by OSM tile server? ", "E")
+                        File.Delete(tile_Path(xtile, ytile, zoom, False))
                         get_tile_server = TileStatus_Enum.Download_Exceeded_Server
                     Else
                         Log(strTileStatusText & "  downloaded from tile server", "I")
@@ -359,7 +362,6 @@ Module modOSM
                             imgFile = Application.StartupPath & "\uiview_download_quota_exceeded.png"
                         Case TileStatus_Enum.Download_Error
                             imgFile = Application.StartupPath & "\uiview_download_error.png"
-                            intFetchedNotAvailable = intFetchedNotAvailable + 1
                         Case TileStatus_Enum.Download_Disabled
                             imgFile = Application.StartupPath & "\uiview_download_disabled.png"
                         Case Else
@@ -614,7 +616,6 @@ Optional ByVal Magnify As Integer = 0 _
                         strFileName = Application.StartupPath & "\uiview_download_quota_exceeded.png"
                     Case TileStatus_Enum.Download_Error
                         strFileName = Application.StartupPath & "\uiview_download_error.png"
-                        intFetchedNotAvailable = intFetchedNotAvailable + 1
                     Case TileStatus_Enum.Download_Disabled
                         strFileName = Application.StartupPath & "\uiview_download_disabled.png"
                     Case Else
@@ -624,10 +625,11 @@ Optional ByVal Magnify As Integer = 0 _
                 ' -------------------------------------------------------
                 Dim fsTile As New FileStream(strFileName, FileMode.Open, FileAccess.Read)
                 bitmap_FromFile = Image.FromStream(fsTile)
-                fsTile.Close()
                 ' Each tile is placed by its offset from the top-left tile, e.g. second column and
-                ' third row at (256, 512).
+                ' third row at (256, 512). The image needs its stream until it is drawn.
                 gr_stitch.DrawImage(bitmap_FromFile, New Point((Math.Abs(intTileX - intTile_TL_X)) * 256, (Math.Abs(intTileY - intTile_TL_Y)) * 256))
+                bitmap_FromFile.Dispose()
+                fsTile.Close()
 
                 ' Show tile info
                 '  ----------------------------------------------------
@@ -883,7 +885,7 @@ Optional ByVal Magnify As Integer = 0 _
             Log(strLogPrefix & "Mixed (leading zero and single digit) folders", "I", 3)
         End If
 
-        Return True
+        Return tile_zoom_leadingzero
     End Function
 
     Function deg2rad(ByVal degrees As Double) As Double
@@ -959,7 +961,8 @@ Optional ByVal Magnify As Integer = 0 _
                 strFileName = Application.StartupPath & "\not_fetched_yet.png"
         End Select
         fstream = New IO.FileStream(strFileName, IO.FileMode.Open, IO.FileAccess.Read)
-        Form1.pboxTile.Image = Image.FromStream(fstream)
+        ' A copy, since an image from a stream needs the stream as long as it is shown.
+        Form1.pboxTile.Image = New Bitmap(Image.FromStream(fstream))
         fstream.Close()
 
         gettile_boundingbox(xtile, ytile, zoom)

@@ -61,8 +61,7 @@ Module modUIView32
 
     ''' <summary>
     ''' Writes two "lat, lon" lines, top-left then bottom-right, then the title cut to 30 characters
-    ''' and a banner. Returns True even when the write fails; the error only reaches the debug
-    ''' output.
+    ''' and a banner. Returns False when the write fails; the error only reaches the debug output.
     ''' </summary>
     Public Function UIView32_INF(ByVal strFileName As String, ByVal Title As String, ByVal TL_lat As Double, ByVal TL_Lon As Double, ByVal BR_Lat As Double, ByVal BR_Lon As Double) As Boolean
         Dim sngL As Single
@@ -108,6 +107,7 @@ Module modUIView32
 
         Catch ex As Exception
             Debug.Print(" INF error " & ex.Message)
+            Return False
         End Try
 
         Return True
@@ -140,8 +140,10 @@ Module modUIView32
             End If
         End If
 
-        sngL = Math.Abs(sngL)
-        intD = CInt(sngL \ 60)
+        ' Rounded to the hundredths written, then split: 3119.9994 minutes gives 52 degrees and 0
+        ' minutes, 3119.7 gives 51 degrees and 59.70.
+        sngL = Math.Round(Math.Abs(sngL), 2)
+        intD = CInt(Int(sngL / 60))
         sngL = sngL - (intD * 60)
         strL = Format(intD, imask) & "." & Format(sngL, "00.00") & strCard
 
@@ -154,8 +156,8 @@ Module modUIView32
 
     ''' <summary>
     ''' Reads "DD.MM.mmX" for latitude or "DDD.MM.mmX" for longitude, X being N, S, E or W. dblL is
-    ''' set even when a check fails, so callers must test the result. Non-numeric fields make CInt
-    ''' throw instead of returning False.
+    ''' set even when a check fails, so callers must test the result. A missing dot returns False at
+    ''' once; non-numeric fields make CInt throw instead of returning False.
     ''' </summary>
     Public Function MakeLatLong(ByRef dblL As Double, ByVal strL As String, _
         ByRef blnLong As Boolean) As Boolean
@@ -173,12 +175,14 @@ Module modUIView32
 
         'Extract degrees and minutes
         intP = InStr(1, strL, ".")
+        If intP = 0 Then Return False
         strD = Microsoft.VisualBasic.Left(strL, intP - 1)
         strMD = Mid(strL, intP + 1, Len(strL) - intP - 1)
 
         'Extract decimal minutes
         blnLong = False
         intS = InStr(strMD, ".")
+        If intS = 0 Then Return False
 
         Select Case Microsoft.VisualBasic.Right(strL, 1)
 

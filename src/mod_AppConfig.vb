@@ -523,6 +523,7 @@ Module mod_AppConfig
 
                 ' Parameter names are case-sensitive here, unlike the client name. A repeated name
                 ' overwrites the earlier value.
+                Try
                 Select Case testarray(I)
                     Case "version"
                         commandline.version = paramvalue(I)
@@ -544,8 +545,8 @@ Module mod_AppConfig
                         End If
 
                     Case "width"
-                        ' An empty or non-numeric value makes this conversion throw before the
-                        ' empty-value check below is reached.
+                        ' An empty or non-numeric value makes this conversion throw, and is reported
+                        ' as a command line error.
                         commandline.width = CType(paramvalue(I), Integer)
                         commandline.width_present = True
 
@@ -554,21 +555,21 @@ Module mod_AppConfig
                         commandline.height_present = True
 
                     Case "lat1"
-                        ' String to Double follows the current culture. Whether "52.0" reads as
-                        ' fifty-two therefore depends on the regional decimal separator.
-                        commandline.lat1 = CType(paramvalue(I), Double)
+                        ' The decimal separator is a dot, whatever the regional settings: "52.0"
+                        ' reads as fifty-two.
+                        commandline.lat1 = Double.Parse(paramvalue(I), Globalization.CultureInfo.InvariantCulture)
                         commandline.lat1_present = True
 
                     Case "lon1"
-                        commandline.lon1 = CType(paramvalue(I), Double)
+                        commandline.lon1 = Double.Parse(paramvalue(I), Globalization.CultureInfo.InvariantCulture)
                         commandline.lon1_present = True
 
                     Case "lat2"
-                        commandline.lat2 = CType(paramvalue(I), Double)
+                        commandline.lat2 = Double.Parse(paramvalue(I), Globalization.CultureInfo.InvariantCulture)
                         commandline.lat2_present = True
 
                     Case "lon2"
-                        commandline.lon2 = CType(paramvalue(I), Double)
+                        commandline.lon2 = Double.Parse(paramvalue(I), Globalization.CultureInfo.InvariantCulture)
                         commandline.lon2_present = True
 
                     Case "magnify"
@@ -580,9 +581,12 @@ Module mod_AppConfig
                         validate_commandline = False
 
                 End Select
+                Catch ex As Exception
+                    ' An empty value is reported below.
+                    If paramvalue(I) <> "" Then tempstring = tempstring & " invalid value for parameter " & testarray(I)
+                    validate_commandline = False
+                End Try
 
-                ' Reached only for values that converted or need no conversion, such as version
-                ' and filename.
                 If paramvalue(I) = "" Then
                     tempstring = tempstring & " missing value for parameter " & testarray(I)
                     validate_commandline = False

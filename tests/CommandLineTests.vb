@@ -9,10 +9,11 @@ Public Class CommandLineTests
     Private ReadOnly TileServer As Process
     Private ReadOnly TileFolder As String = NewTempFolder()
     Private ReadOnly OutFolder As String = NewTempFolder()
+    Private ReadOnly SiteFolder As String = NewTempFolder()
     Private Port As Integer
 
     Public Sub New()
-        TileServer = StartTileServer(Port, Requests)
+        TileServer = StartTileServer(Port, Requests, SiteFolder)
         WriteProgramIni(TileFolder, "http://127.0.0.1:" & Port & "/")
     End Sub
 
@@ -24,8 +25,8 @@ Public Class CommandLineTests
         Return """UIView32Mapserver&version=2.0.1&filename=" & strFolder & "/b.gif&width=600&height=400&lat1=52.0&lon1=4&lat2=51.5&lon2=5.0&magnify=0"""
     End Function
 
-    Private Sub RunJob()
-        Dim p As Process = StartProgram(MapRequest(OutFolder))
+    Private Sub RunJob(Optional ByVal strLanguage As String = "")
+        Dim p As Process = StartProgram(MapRequest(OutFolder), If(strLanguage = "", Nothing, New Dictionary(Of String, String) From {{"LANG", strLanguage}, {"LC_ALL", strLanguage}}))
         Assert.True(p.WaitForExit(120000), "the program did not end")
     End Sub
 
@@ -35,9 +36,14 @@ Public Class CommandLineTests
         End SyncLock
     End Function
 
-    <Fact>
-    Public Sub MapRequestWritesGifAndInfThenEnds()
-        RunJob()
+    ''' <summary>
+    ''' The coordinates have a dot for decimal separator, whatever the machine's regional settings.
+    ''' </summary>
+    <Theory>
+    <InlineData("")>
+    <InlineData("nl_NL.UTF-8")>
+    Public Sub MapRequestWritesGifAndInfThenEnds(ByVal strLanguage As String)
+        RunJob(strLanguage)
         Using fs As New FileStream(Path.Combine(OutFolder, "b.gif"), FileMode.Open, FileAccess.Read), gif As Drawing.Image = Drawing.Image.FromStream(fs)
             Assert.Equal(New Drawing.Size(600, 400), gif.Size)
         End Using
@@ -46,6 +52,19 @@ Public Class CommandLineTests
         Assert.Equal("51.30.00N, 005.00.00E", lines(1))
         Assert.Equal(12, TileRequests())
         Assert.True(File.Exists(Path.Combine(TileFolder, "10/523/338.png")))
+    End Sub
+
+    <Fact>
+    Public Sub BlockingReplyOfTheTileServerIsNotKeptAsTile()
+        ' The server's blocking reply is an image of 254 x 254 pixels.
+        Directory.CreateDirectory(Path.Combine(SiteFolder, "10", "523"))
+        Using tile As New Drawing.Bitmap(254, 254)
+            tile.Save(Path.Combine(SiteFolder, "10", "523", "338.png"), Drawing.Imaging.ImageFormat.Png)
+        End Using
+        RunJob()
+        Assert.True(File.Exists(Path.Combine(OutFolder, "b.gif")))
+        Assert.False(File.Exists(Path.Combine(TileFolder, "10/523/338.png")))
+        Assert.True(File.Exists(Path.Combine(TileFolder, "10/523/339.png")))
     End Sub
 
     <Fact>
@@ -61,6 +80,8 @@ Public Class CommandLineTests
     <Theory>
     <InlineData("/no/such/folder", "&magnify=0", "Parameter filename : Folder /no/such/folder does not exist.")>
     <InlineData("", "&colour=red", " unknown parameter colour")>
+    <InlineData("", "&magnify=", " missing value for parameter magnify")>
+    <InlineData("", "&magnify=x", " invalid value for parameter magnify")>
     Public Sub BadParameterIsLoggedAndNoMapIsWritten(ByVal strFolder As String, ByVal strExtra As String, ByVal strError As String)
         If strFolder = "" Then strFolder = OutFolder
         ' The extra parameter replaces magnify, so the count of ten stays.

@@ -58,6 +58,9 @@ Public Class MapRuleTests
         Assert.Equal(51.5, dblLat, 6)
         Assert.Equal(5.0, dblLon, 6)
         Assert.False(MakeLatLong(dblLat, "52.00.00X", False))
+        ' Minutes that round up to a whole degree, and a fraction of a minute under a degree.
+        UIView32_INF(strInf, "", 51.99999, 4.995, 0, 0)
+        Assert.Equal("52.00.00N, 004.59.70E", File.ReadAllLines(strInf)(0))
     End Sub
 
     <Fact>

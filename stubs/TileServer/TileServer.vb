@@ -1,6 +1,7 @@
 ' Stand-in for the OpenStreetMap tile server and for the maker's download site, for tries and
 ' tests on this machine only. Usage: mono TileServer.exe <port> [site folder]
-' Listens on 127.0.0.1:<port> and answers GET .../{z}/{x}/{y}.png with a 256x256 PNG drawn from
+' Listens on 127.0.0.1:<port> and answers GET .../{z}/{x}/{y}.png with the file at that path in
+' the site folder if there is one (a test's blocking reply, say), else with a 256x256 PNG drawn from
 ' z, x and y (the tile's numbers on a colour computed from them), GET .../<name> with the file of
 ' that name in the site folder (default: beside this program, where update_info3.txt and the
 ' installer stand-in are), a request for another host (as a proxy receives it) with a short page,
@@ -39,8 +40,11 @@ Module TileServer
         Dim strPath As String = Regex.Replace(parts(1), "^https?://[^/]+", "")
         Dim m As Match = Regex.Match(strPath, "/(\d+)/(\d+)/(\d+)\.png$")
         Dim strFile As String = Path.Combine(SiteFolder, Path.GetFileName(strPath))
+        Dim strTile As String = Path.Combine(SiteFolder, strPath.TrimStart("/"c))
         If parts(0) <> "GET" Then
             Send(stream, "404 Not Found", "text/plain", Text.Encoding.ASCII.GetBytes("not found"))
+        ElseIf m.Success AndAlso File.Exists(strTile) Then
+            Send(stream, "200 OK", "image/png", File.ReadAllBytes(strTile))
         ElseIf m.Success Then
             Send(stream, "200 OK", "image/png", DrawTile(CInt(m.Groups(1).Value), CInt(m.Groups(2).Value), CInt(m.Groups(3).Value)))
         ElseIf File.Exists(strFile) Then
