@@ -402,7 +402,7 @@ Public Class ClsUpdate
 
             c_UpdateState = 13
             ' Execute the new version installer (magic. reads the ini information and installs the correct stuff in the correct location)
-            ExecuteAndWait(c_FullInstallerPath, c_FullAppPath)
+            If c_blnSanityCheck Then ExecuteAndWait(c_FullInstallerPath, """" & c_FullAppPath & """")
 
             ' close, exit. Installer now starts the new application
             If c_blnSanityCheck = False Then
@@ -516,10 +516,11 @@ Public Class ClsUpdate
 
                         If Not c_blnSanityCheck Then
                             MsgBox("An error occurred (1): " & vbCrLf & c_ErrorMessage, vbOKOnly, "Manual check for update")
+                            Exit Sub
                         End If
 
                         ' Execute the updater (asynchronous). Updater will wait a few seconds before starting work, allowing the application to shut down nicely
-                        ExecuteAndReturn(c_FullInstallerPath, c_FullAppPath)
+                        ExecuteAndReturn(c_FullInstallerPath, """" & c_FullAppPath & """")
 
                         If Not c_blnSanityCheck Then
                             MsgBox("An error occurred (2): " & vbCrLf & c_ErrorMessage, vbOKOnly, "Manual check for update")
@@ -570,8 +571,8 @@ Public Class ClsUpdate
         Const strSection As String = "SETUP"
         Try
 
-            c_DefaultCheckInterval = objIniFile.GetString(strSection, "InstallPath", "1 week")
-            c_lngLastChecked = objIniFile.GetInteger(strSection, "UpdateURL", 4711)
+            c_DefaultCheckInterval = objIniFile.GetString(strSection, "CheckInterval", "1 week")
+            c_lngLastChecked = objIniFile.GetInteger(strSection, "LastChecked", 4711)
 
         Catch ex As Exception
             c_blnSanityCheck = False
@@ -811,7 +812,7 @@ Public Class ClsUpdate
         Dim SetupExe As String = ""
 
         CopyURLToFile(_appDownloadURL, c_LocalSetupPath)
-        If Path.GetExtension(c_LocalSetupPath).ToLower = ".zip" Then
+        If c_blnSanityCheck And Path.GetExtension(c_LocalSetupPath).ToLower = ".zip" Then
             ' delete the old contents of installer folder 
             If Directory.Exists(c_LocalSetupFolder) Then
                 For Each files As String In Directory.GetFiles(c_LocalSetupFolder, "*.*", SearchOption.AllDirectories)
@@ -850,7 +851,7 @@ Public Class ClsUpdate
 
     Public Sub InstallApplication()
         If c_blnSanityCheck Then
-            _localSetupOptions = "/SILENT /DIR=""" & _appInstallPath & """"
+            _localSetupOptions = "/SILENT /DIR=""" & c_AppInfo.InstallPath & """"
             ExecuteAndWait(c_LocalSetupPath, _localSetupOptions)                  ' and now install the released version on the basepath
         End If
     End Sub
@@ -897,6 +898,8 @@ Public Class ClsUpdate
                 ExternalProgram.Start()
 
             Catch ex As Exception
+                c_blnSanityCheck = False
+                c_ErrorMessage = "Could not start process " & strProgramName & vbCrLf & "reason : " & ex.Message
             End Try
         End If
 
@@ -971,7 +974,7 @@ Public Class ClsUpdate
 
         strFromURL = c_URL & "/inline_updates/" & c_AppInfo.AppName.ToLower & "/" & c_InlineExeFile      'exeName is just the filename, not the full path
 
-        strToFilename = "C:\temp\" & c_InlineExeFile
+        strToFilename = _tempDir & "\" & c_InlineExeFile
         CopyURLToFile(strFromURL, strToFilename)
         If Not c_blnSanityCheck Then
             MsgBox("inline_update() An error occurred: " & vbCrLf & c_ErrorMessage, vbOKOnly, "Inline update")
@@ -1027,6 +1030,7 @@ Public Class ClsUpdate
                     End If
                 End If
             End While
+            objStreamReader.Close()
 
             With c_AppInfo
                 .Released = strVer

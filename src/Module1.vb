@@ -329,7 +329,7 @@ Module Module1
         ElseIf AppW32 <> "" Then
             QQ.DownloadURL = AppW32
         Else
-            QQ.DownloadURL = "http://www.velsavio.nl/downloads/beta"
+            QQ.DownloadURL = "https://www.velsavio.nl/downloads/beta"
         End If
 
         QQ.Process()
@@ -353,7 +353,7 @@ Module Module1
         ElseIf AppW32 <> "" Then
             QQ.DownloadURL = AppW32
         Else
-            QQ.DownloadURL = "http://www.velsavio.nl/downloads/beta"
+            QQ.DownloadURL = "https://www.velsavio.nl/downloads/beta"
         End If
 
         QQ.Process()

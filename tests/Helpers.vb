@@ -90,17 +90,19 @@ Friend Module Helpers
     End Function
 
     ''' <summary>
-    ''' Runs the action; the first dialog of that type it opens (a message box unless named) is
-    ''' answered with the button of that text. Returns the dialog's caption and text, or Nothing.
+    ''' Runs the action; each dialog of that type it opens (a message box unless named) is answered
+    ''' with the button of that text. Returns the dialogs' captions and texts, or Nothing.
     ''' </summary>
     Public Function AnswerDialog(ByVal strButton As String, ByVal action As Action, Optional ByVal strDialogType As String = "MessageBoxForm") As String
         Dim strSeen As String = Nothing
+        Dim answered As New List(Of Windows.Forms.Form)
         Dim t As New Windows.Forms.Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList()
-                                   If f.GetType().Name = strDialogType AndAlso strSeen Is Nothing Then
+                                   If f.GetType().Name = strDialogType AndAlso Not answered.Contains(f) Then
+                                       answered.Add(f)
                                        Dim fi As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                                       strSeen = f.Text & ": " & If(fi Is Nothing, "", CStr(fi.GetValue(f)))
+                                       strSeen &= f.Text & ": " & If(fi Is Nothing, "", CStr(fi.GetValue(f))) & vbLf
                                        FindButton(f, strButton).PerformClick()
                                    End If
                                Next

@@ -80,9 +80,15 @@ Public Class UpdateTests
     <InlineData("0.9.9", False, "")>
     <InlineData("9.0", False, "invalid version 9.0")>
     <InlineData("9.0.0.0.0", False, "invalid version 9.0.0.0.0")>
-    Public Sub PublishedVersionDecidesTheInstall(ByVal strVersion As String, ByVal blnInstall As Boolean, ByVal strError As String)
+    <InlineData("9.0.0.1", True, "", "a folder with spaces")>
+    Public Sub PublishedVersionDecidesTheInstall(ByVal strVersion As String, ByVal blnInstall As Boolean, ByVal strError As String, Optional ByVal strFolder As String = "")
         PublishVersion(strVersion)
-        Dim QQ As New ClsUpdate() With {.AppPath = Path.Combine(AppFolder, "OSM_Maptool.exe"), .Interactive = False, .DownloadURL = "http://127.0.0.1:" & Port & "/downloads/beta"}
+        Dim strApp As String = Path.Combine(AppFolder, "OSM_Maptool.exe")
+        If strFolder <> "" Then
+            strApp = Path.Combine(Directory.CreateDirectory(Path.Combine(NewTempFolder(), strFolder)).FullName, "OSM_Maptool.exe")
+            File.Copy(Path.Combine(AppFolder, "OSM_Maptool.exe"), strApp)
+        End If
+        Dim QQ As New ClsUpdate() With {.AppPath = strApp, .Interactive = False, .DownloadURL = "http://127.0.0.1:" & Port & "/downloads/beta"}
         QQ.Process()
         Assert.True(Requested("update_info3.txt"))
         Assert.Equal(blnInstall, Requested("installer.exe"))
@@ -93,7 +99,55 @@ Public Class UpdateTests
             Do Until File.Exists(InstallerLog) OrElse sw.ElapsedMilliseconds > 10000
                 Threading.Thread.Sleep(100)
             Loop
-            Assert.Contains(AppFolder & "/OSM_Maptool.exe", File.ReadAllText(InstallerLog))
+            Assert.Contains("installer ran with: " & strApp & vbLf, File.ReadAllText(InstallerLog))
         End If
+    End Sub
+
+    <Fact>
+    Public Sub FailedInstallerDownloadStartsNoEarlierInstaller()
+        PublishVersion("9.0.0.1")
+        Dim QQ As New ClsUpdate() With {.AppPath = Path.Combine(AppFolder, "OSM_Maptool.exe"), .Interactive = False, .DownloadURL = "http://127.0.0.1:" & Port & "/downloads/beta"}
+        File.Copy(Path.Combine(AppFolder, "installer.exe"), QQ.InstallerPath, True)
+        ' The installer of an earlier update is still open, so the new one can't be written.
+        Dim strSeen As String
+        Using fs As New FileStream(QQ.InstallerPath, FileMode.Open, FileAccess.Read, FileShare.Read)
+            strSeen = AnswerDialog("OK", Sub() QQ.Process())
+        End Using
+        Assert.Contains("An error occurred (1)", strSeen)
+        ' Nothing is started after it (here the failed download emptied the old file, so a start
+        ' would fail as error 2).
+        Assert.DoesNotContain("An error occurred (2)", strSeen)
+        Threading.Thread.Sleep(2000)
+        Assert.False(File.Exists(InstallerLog))
+    End Sub
+
+    <Fact>
+    Public Sub DefaultDownloadSiteIsAskedOverTls()
+        Dim p As Process = StartProgram("", New Dictionary(Of String, String) From {
+            {"VELSAVIO_DOWNLOAD", ""}, {"VELSAVIO_DOWNLOAD_OSMMAPTOOL", ""}, {"http_proxy", "http://127.0.0.1:" & Port & "/"}})
+        Try
+            Dim sw As Stopwatch = Stopwatch.StartNew()
+            Do Until Requested("www.velsavio.nl") OrElse sw.ElapsedMilliseconds > 30000
+                Threading.Thread.Sleep(200)
+            Loop
+        Finally
+            EndProgram(p)
+        End Try
+        Assert.True(Requested("CONNECT www.velsavio.nl:443"))
+        Assert.False(Requested("http://www.velsavio.nl"))
+    End Sub
+
+    ''' <summary>
+    ''' The schedule in the updater's INI: the interval (1 week unless set) since the last check.
+    ''' </summary>
+    <Fact>
+    Public Sub CheckIsRequiredOnlyOnceTheIntervalHasPassed()
+        Dim strIni As String = Path.Combine(SiteFolder, "updater.ini")
+        Dim QQ As New ClsUpdate() With {.UpdaterINIfile = strIni}
+        Dim strLastChecked As String = "LastChecked=" & DateDiff("s", CDate("1/1/1970"), Now.AddDays(-8)) & vbLf
+        File.WriteAllText(strIni, "[SETUP]" & vbLf & "CheckInterval=1 month" & vbLf & strLastChecked)
+        Assert.False(QQ.UpdateCheckRequired)
+        File.WriteAllText(strIni, "[SETUP]" & vbLf & strLastChecked)
+        Assert.True(QQ.UpdateCheckRequired)
     End Sub
 End Class
