@@ -7,7 +7,11 @@ Public Class FrmMaintenance
     Dim ZoomMin As Integer
 
     Private Sub BtnStartRefresh_Click(sender As Object, e As EventArgs) Handles BtnStartRefresh.Click
-        ' Only the zoom range is read back from the form; the area is the one set on load.
+        ' The area and the zoom range are read back from the form, as the user set them.
+        dblLatTL = TxtLatTopLeft.Text
+        dblLonTL = TxtLonTopLeft.Text
+        dblLatBR = TxtLatBottomRight.Text
+        dblLonBR = TxtLonBottomRight.Text
         ZoomMin = NudZoomMin.Value
         ZoomMax = NudZoomMax.Value
         FetchTiles(dblLatTL, dblLonTL, dblLatBR, dblLonBR, ZoomMin, ZoomMax)

@@ -13,7 +13,7 @@ Module Module1
         If TL_Lon < BR_Lon Then
             Return TL_Lon + (X * dblStep)
         Else
-            Return (My.Forms.frmMap.get_pboxWidth() - X) * dblStep
+            Return BR_Lon + (My.Forms.frmMap.get_pboxWidth() - X) * dblStep
         End If
     End Function
 

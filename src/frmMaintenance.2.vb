@@ -24,14 +24,20 @@ Public Class frmMaintenance
         txtLonTopLeft.Text = dblLonTL
         txtLatBottomRight.Text = dblLatBR
         txtLonBottomRight.Text = dblLonBR
-
+        nudZoomMin.Value = ZoomMin
+        nudZoomMax.Value = ZoomMax
 
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
-        ' Uses the values set at load, so edits to the text boxes or zoom controls don't change
-        ' the fetch.
+        ' Uses the values in the text boxes and zoom controls, as the user set them.
+        dblLatTL = txtLatTopLeft.Text
+        dblLonTL = txtLonTopLeft.Text
+        dblLatBR = txtLatBottomRight.Text
+        dblLonBR = txtLonBottomRight.Text
+        ZoomMin = nudZoomMin.Value
+        ZoomMax = nudZoomMax.Value
         Call FetchTiles(dblLatTL, dblLonTL, dblLatBR, dblLonBR, ZoomMin, ZoomMax)
 
     End Sub

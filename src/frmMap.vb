@@ -59,18 +59,19 @@ Public Class frmMap
     Private Sub pboxFinalMap_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pboxFinalMap.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' MouseMove and MouseUp draw frames only while this is True, so a right-button press
-            ' starts no rubber band.
+            ' starts no rubber band and draws no frame.
             RubberBand.blnDragging = True
             RubberBand.X_start = e.X
             RubberBand.Y_start = e.Y
-            RubberBand.width = 1
-            RubberBand.height = 1
+            ' No size until the mouse moves, so a click without a drag asks for no map.
+            RubberBand.width = 0
+            RubberBand.height = 0
+            RubberBandRectangle = pboxFinalMap.RectangleToScreen(New Drawing.Rectangle(RubberBand.x, RubberBand.y, RubberBand.width, RubberBand.height))
+            ' ControlPaint.DrawReversibleFrame inverts screen pixels in screen coordinates, so drawing
+            ' the same rectangle a second time erases it. Every frame drawn here must be drawn once
+            ' more before the rectangle changes.
+            System.Windows.Forms.ControlPaint.DrawReversibleFrame(RubberBandRectangle, Me.BackColor, FrameStyle.Dashed)
         End If
-        RubberBandRectangle = pboxFinalMap.RectangleToScreen(New Drawing.Rectangle(RubberBand.x, RubberBand.y, RubberBand.width, RubberBand.height))
-        ' ControlPaint.DrawReversibleFrame inverts screen pixels in screen coordinates, so drawing
-        ' the same rectangle a second time erases it. Every frame drawn here must be drawn once
-        ' more before the rectangle changes.
-        System.Windows.Forms.ControlPaint.DrawReversibleFrame(RubberBandRectangle, Me.BackColor, FrameStyle.Dashed)
 
     End Sub
 
@@ -104,7 +105,7 @@ Public Class frmMap
         If TL_Lon < BR_Lon Then
             Lon = TL_Lon + (e.X * Delta_long)
         Else
-            Lon = (get_pboxWidth() - e.X) * Delta_long
+            Lon = BR_Lon + (get_pboxWidth() - e.X) * Delta_long
         End If
         If TL_Lat < BR_Lat Then
             Lat = TL_Lat + (e.Y * Delta_latitude)
@@ -131,6 +132,7 @@ Public Class frmMap
         Dim Delta_latitude As Double = Delta_Lat / get_pboxHeight()
 
         Dim strs() As String
+        Dim fs As FileStream
 
         If e.Button = Windows.Forms.MouseButtons.Right Then
         End If
@@ -174,6 +176,9 @@ Public Class frmMap
                 MsgBox(String.Concat(strs), MsgBoxStyle.Information, "New map info")
 
                 UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, Left_Top_Lon, Left_Top_Lat, Right_Bot_Lon, Right_Bot_Lat, 0)
+                fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
+                pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
+                fs.Close()
 
             End If
 
@@ -195,8 +200,9 @@ Public Class frmMap
         UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         ' Loading through a FileStream that is then closed leaves map.gif unlocked, so the next
         ' render can overwrite it. Image.FromFile would hold the file until the image is disposed.
+        ' A copy is shown, since an image from a stream needs the stream as long as it is used.
         fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
-        pboxFinalMap.Image = Image.FromStream(fs)
+        pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
         fs.Close()
         Call EnableControls(True)
 
@@ -211,7 +217,7 @@ Public Class frmMap
         BR_Lon = BR_Lon
         UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
-        pboxFinalMap.Image = Image.FromStream(fs)
+        pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
         fs.Close()
         Call EnableControls(True)
     End Sub
@@ -226,7 +232,7 @@ Public Class frmMap
         BR_Lon = adjust_lon(BR_Lon - (Delta_Lon / 4))
         UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
-        pboxFinalMap.Image = Image.FromStream(fs)
+        pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
         fs.Close()
         Call EnableControls(True)
     End Sub
@@ -240,7 +246,7 @@ Public Class frmMap
         BR_Lon = adjust_lon(BR_Lon + (Delta_Lon / 4))
         UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
-        pboxFinalMap.Image = Image.FromStream(fs)
+        pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
         fs.Close()
         Call EnableControls(True)
     End Sub
@@ -254,7 +260,7 @@ Public Class frmMap
         Dim fs As FileStream
         UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
-        pboxFinalMap.Image = Image.FromStream(fs)
+        pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
         fs.Close()
         ' UIView32_INF takes latitude before longitude, while UIView32_Map takes longitude first.
         UIView32_INF("a.INF", "plaatje", TL_Lat, TL_Lon, BR_Lat, BR_Lon)
@@ -271,7 +277,7 @@ Public Class frmMap
         UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         wait(200)
         fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
-        pboxFinalMap.Image = Image.FromStream(fs)
+        pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
         fs.Close()
     End Sub
 
@@ -286,7 +292,7 @@ Public Class frmMap
         UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         wait(200)
         fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
-        pboxFinalMap.Image = Image.FromStream(fs)
+        pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
         fs.Close()
     End Sub
 

@@ -63,10 +63,10 @@ Public Class frmTiles
         xtile_br = modOSM.tilex(lon_br, Zoom)
         ytile_br = modOSM.tiley(lat_br, Zoom)
 
-        ' Pixels per tile, rounded to Integer; e.g. 998 pixels over 100 tiles gives 9.98 + 1, so
-        ' 11. Equal corner tiles make the divisor zero, and the conversion overflows.
-        dx = (pc.Width - 2) / (xtile_br - xtile_tl) + 1
-        dy = (pc.Height - 2) / (ytile_br - ytile_tl) + 1
+        ' Whole pixels per tile, for every tile from the first to the last corner tile, so the grid
+        ' fits the picture; e.g. 998 pixels over 100 tiles gives 9.
+        dx = (pc.Width - 2) \ (xtile_br - xtile_tl + 1)
+        dy = (pc.Height - 2) \ (ytile_br - ytile_tl + 1)
 
         For ix = xtile_tl To xtile_br
             For iy = ytile_tl To ytile_br

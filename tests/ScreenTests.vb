@@ -237,6 +237,13 @@ Public Class ScreenTests
             Assert.All(tiles, Sub(t) Assert.True(File.Exists(t), t))
             Assert.Equal("Zoom : 7, Tile 1 from " & tiles.Count(), shown.First())
             Assert.Equal(vbCrLf & "Finished!", maint.TxtStatus.Text)
+            ' An area typed in the boxes is the one fetched.
+            maint.TxtLatTopLeft.Text = "61"
+            maint.TxtLonTopLeft.Text = "20"
+            maint.TxtLatBottomRight.Text = "60"
+            maint.TxtLonBottomRight.Text = "21"
+            maint.BtnStartRefresh.PerformClick()
+            Assert.True(File.Exists(Path.Combine(strFolder, "7", CStr(tilex(20, 7)), tiley(61, 7) & ".png")))
         Finally
             EndProgram(server)
         End Try
@@ -285,6 +292,7 @@ Public Class ScreenTests
             ' A drag down and right renders the area it covers, after a message with its corners.
             Dim expected As Double() = {TL_Lon + 100 * Delta_Lon / map.get_pboxWidth(), TL_Lat - 200 * Delta_Lat / map.get_pboxHeight()}
             File.SetLastWriteTime(strMap, Date.Now.AddDays(-1))
+            Dim shown As Drawing.Image = map.pboxFinalMap.Image
             Dim strInfo As String = AnswerDialog("OK", Sub()
                                                            RaiseMouse(map.pboxFinalMap, "OnMouseDown", 100, 200)
                                                            RaiseMouse(map.pboxFinalMap, "OnMouseMove", 500, 600)
@@ -294,6 +302,13 @@ Public Class ScreenTests
             Assert.Equal(expected(0), TL_Lon, 9)
             Assert.Equal(expected(1), TL_Lat, 9)
             Assert.True(File.GetLastWriteTime(strMap) > Date.Now.AddMinutes(-1))
+            Assert.NotSame(shown, map.pboxFinalMap.Image)
+            ' A click without a drag asks for no map.
+            Assert.Null(AnswerDialog("OK", Sub()
+                                               RaiseMouse(map.pboxFinalMap, "OnMouseDown", 300, 300)
+                                               RaiseMouse(map.pboxFinalMap, "OnMouseUp", 300, 300)
+                                           End Sub))
+            Assert.Equal(expected(0), TL_Lon, 9)
         Finally
             EndProgram(server)
         End Try
@@ -342,13 +357,18 @@ Public Class ScreenTests
         File.WriteAllText(Path.Combine(strFolder, "14", CStr(x0), y0 & ".png"), "")
         File.WriteAllText(Path.Combine(strFolder, "14", CStr(x0), y0 + 1 & ".png"), "")
         File.SetLastWriteTime(Path.Combine(strFolder, "14", CStr(x0), y0 + 1 & ".png"), Date.Now.AddDays(-300))
-        Dim t As New frmTiles
+        ' Xvfb has no window manager to maximize the window: it is made big enough for cells of a
+        ' few pixels.
+        Dim t As New frmTiles With {.Size = New Drawing.Size(1200, 1000)}
         t.Show()
         Dim bmp As Drawing.Bitmap = CType(t.PictureBox1.Image, Drawing.Bitmap)
-        Dim dy As Integer = (t.PictureBox1.Height - 2) / (tiley(50.25, 14) - y0) + 1
+        Dim intRows As Integer = tiley(50.25, 14) - y0 + 1, intColumns As Integer = tilex(7.33, 14) - x0 + 1
+        Dim dy As Integer = (t.PictureBox1.Height - 2) \ intRows, dx As Integer = (t.PictureBox1.Width - 2) \ intColumns
         Assert.Equal(Drawing.Color.Green.ToArgb(), bmp.GetPixel(1, 1).ToArgb())
         Assert.Equal(Drawing.Color.Black.ToArgb(), bmp.GetPixel(1, dy + 1).ToArgb())
         Assert.Equal(Drawing.Color.Red.ToArgb(), bmp.GetPixel(1, 2 * dy + 1).ToArgb())
+        ' The last tile's cell lies inside the picture.
+        Assert.Equal(Drawing.Color.Red.ToArgb(), bmp.GetPixel((intColumns - 1) * dx + 2, (intRows - 1) * dy + 1).ToArgb())
         t.Close()
     End Sub
 
