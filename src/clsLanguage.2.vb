@@ -227,6 +227,7 @@ Public Class clsLanguage
             Console.WriteLine(CStr(intTeller) & ": " & strEcho)
             intTeller += 1
         Loop
+        Sr.Close()
         Return "abc"
 
     End Function
@@ -280,7 +281,7 @@ Public Class clsLanguage
                 ' leaves both the current language and the table unchanged.
                 read_languageFile(Languages(ix).Filename, ix)
             Else
-                MsgBox("can not locate language file for language " & value & ".", MsgBoxStyle.Critical, "strAppName")
+                MsgBox("can not locate language file for language " & value & ".", MsgBoxStyle.Critical, Application.ProductName)
             End If
         End Set
     End Property
@@ -338,7 +339,7 @@ Public Class clsLanguage
                 c_LogSeverity = "E"
                 c_NumTranslateErrors += 1
                 bError = True
-            Else
+            ElseIf Translation IsNot Nothing Then
                 ' do not process an empty table or no proper keyname
                 For ix = 0 To UBound(Translation)
                     If Translation(ix).ItemName = strKey Then
@@ -348,7 +349,7 @@ Public Class clsLanguage
                     End If
                 Next
             End If
-            If intLocation = -1 Then
+            If intLocation = -1 And Not bError Then
                 c_LogText = "Key not found: [" & strKey & "]"
                 c_LogSeverity = "E"
                 c_NumTranslateErrors += 1

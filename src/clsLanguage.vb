@@ -291,6 +291,7 @@ exit_point:
             End If
             linecount = linecount + 1
         End While
+        SR.Close()
         Return result
     End Function
     Public ReadOnly Property LanguageList() As String
