@@ -44,7 +44,6 @@ Public Class ClsUpdate
     Private _localSetupOptions As String
     Private ReadOnly _tempDir As String
     Private _appDownloadURL As String
-    Private ReadOnly _appInstallPath As String
     Private ReadOnly _appVersionReleased As String
     Private ReadOnly _lastCheckedUsed As Boolean
     Private _updaterMode As String

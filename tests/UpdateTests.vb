@@ -80,14 +80,11 @@ Public Class UpdateTests
     <InlineData("0.9.9", False, "")>
     <InlineData("9.0", False, "invalid version 9.0")>
     <InlineData("9.0.0.0.0", False, "invalid version 9.0.0.0.0")>
-    <InlineData("9.0.0.1", True, "", "a folder with spaces")>
-    Public Sub PublishedVersionDecidesTheInstall(ByVal strVersion As String, ByVal blnInstall As Boolean, ByVal strError As String, Optional ByVal strFolder As String = "")
+    Public Sub PublishedVersionDecidesTheInstall(ByVal strVersion As String, ByVal blnInstall As Boolean, ByVal strError As String)
         PublishVersion(strVersion)
-        Dim strApp As String = Path.Combine(AppFolder, "OSM_Maptool.exe")
-        If strFolder <> "" Then
-            strApp = Path.Combine(Directory.CreateDirectory(Path.Combine(NewTempFolder(), strFolder)).FullName, "OSM_Maptool.exe")
-            File.Copy(Path.Combine(AppFolder, "OSM_Maptool.exe"), strApp)
-        End If
+        ' The program is installed in a folder whose name has spaces.
+        Dim strApp As String = Path.Combine(Directory.CreateDirectory(Path.Combine(NewTempFolder(), "a folder with spaces")).FullName, "OSM_Maptool.exe")
+        File.Copy(Path.Combine(AppFolder, "OSM_Maptool.exe"), strApp)
         Dim QQ As New ClsUpdate() With {.AppPath = strApp, .Interactive = False, .DownloadURL = "http://127.0.0.1:" & Port & "/downloads/beta"}
         QQ.Process()
         Assert.True(Requested("update_info3.txt"))
