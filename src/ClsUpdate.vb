@@ -65,7 +65,7 @@ Public Class ClsUpdate
     Private c_IsRunning As Boolean
 
     Public Sub New()
-        c_UpdateState = 0
+        c_UpdateState = UpdateStates.Initialize
         c_blnSanityCheck = True
         c_ErrorMessage = ""
         c_URL = ""
@@ -394,12 +394,12 @@ Public Class ClsUpdate
             UpdateINI()
 
             ' Now, in the application part, download the SETUP for the latest version
-            c_UpdateState = 11
+            c_UpdateState = UpdateStates.DownloadInstaller
 
             ' Download the new version installer
             DownloadInstaller()
 
-            c_UpdateState = 13
+            c_UpdateState = UpdateStates.StartInstaller
             ' Execute the new version installer (magic. reads the ini information and installs the correct stuff in the correct location)
             If c_blnSanityCheck Then ExecuteAndWait(c_FullInstallerPath, """" & c_FullAppPath & """")
 

@@ -263,11 +263,11 @@ Public Class frmConfig
             Case MsgBoxResult.Yes
                 OSM_settings.download_expired_tiles = True
                 OSM_settings.download_tiles = True
-                OSM_settings.expiration_days = 200
-                OSM_settings.max_zoom = 13
-                OSM_settings.min_zoom = 5
-                OSM_settings.OSM_LocalPath = "C:\OSMTiles"
-                OSM_settings.OSM_URL = "http://tile.openstreetmap.org/"
+                OSM_settings.expiration_days = OSM_RETENTION_DAYS
+                OSM_settings.max_zoom = OSM_ZOOM_MAX
+                OSM_settings.min_zoom = OSM_ZOOM_MIN
+                OSM_settings.OSM_LocalPath = OSM_TILE_ROOTDIR
+                OSM_settings.OSM_URL = OSM_TILE_SERVER
                 OSM_settings.Prefer_LeadingZero = False
 
                 cThisApp.LogfileRetentionDays = 30

@@ -175,7 +175,7 @@ Public Class frmMap
                                          map_X_to_Lon(TL_Lon, BR_Lon, RubberBand.X_end), ", ", map_Y_to_Lat(TL_Lat, BR_Lat, RubberBand.Y_end)}
                 MsgBox(String.Concat(strs), MsgBoxStyle.Information, "New map info")
 
-                UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, Left_Top_Lon, Left_Top_Lat, Right_Bot_Lon, Right_Bot_Lat, 0)
+                UIView32_Map(OSM_UIVIEW_MAPSERVER_VERSION, MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, Left_Top_Lon, Left_Top_Lat, Right_Bot_Lon, Right_Bot_Lat, 0)
                 fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
                 pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
                 fs.Close()
@@ -197,7 +197,7 @@ Public Class frmMap
         TL_Lon = TL_Lon
         BR_Lat = BR_Lat + (Delta_Lat / 4)
         BR_Lon = BR_Lon
-        UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
+        UIView32_Map(OSM_UIVIEW_MAPSERVER_VERSION, MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         ' Loading through a FileStream that is then closed leaves map.gif unlocked, so the next
         ' render can overwrite it. Image.FromFile would hold the file until the image is disposed.
         ' A copy is shown, since an image from a stream needs the stream as long as it is used.
@@ -215,7 +215,7 @@ Public Class frmMap
         TL_Lon = TL_Lon
         BR_Lat = BR_Lat - (Delta_Lat / 4)
         BR_Lon = BR_Lon
-        UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
+        UIView32_Map(OSM_UIVIEW_MAPSERVER_VERSION, MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
         pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
         fs.Close()
@@ -230,7 +230,7 @@ Public Class frmMap
         TL_Lon = adjust_lon(TL_Lon - (Delta_Lon / 4))
         BR_Lat = BR_Lat
         BR_Lon = adjust_lon(BR_Lon - (Delta_Lon / 4))
-        UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
+        UIView32_Map(OSM_UIVIEW_MAPSERVER_VERSION, MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
         pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
         fs.Close()
@@ -244,7 +244,7 @@ Public Class frmMap
         TL_Lon = adjust_lon(TL_Lon + (Delta_Lon / 4))
         BR_Lat = BR_Lat
         BR_Lon = adjust_lon(BR_Lon + (Delta_Lon / 4))
-        UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
+        UIView32_Map(OSM_UIVIEW_MAPSERVER_VERSION, MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
         pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
         fs.Close()
@@ -258,7 +258,7 @@ Public Class frmMap
     ''' </summary>
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Dim fs As FileStream
-        UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
+        UIView32_Map(OSM_UIVIEW_MAPSERVER_VERSION, MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
         pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
         fs.Close()
@@ -274,7 +274,7 @@ Public Class frmMap
         TL_Lon = TL_Lon - (Delta_Lon / 2)
         BR_Lat = BR_Lat - (Delta_Lat / 2)
         BR_Lon = BR_Lon + (Delta_Lon / 2)
-        UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
+        UIView32_Map(OSM_UIVIEW_MAPSERVER_VERSION, MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         wait(200)
         fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
         pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))
@@ -289,7 +289,7 @@ Public Class frmMap
         TL_Lon = TL_Lon + (Delta_Lon / 4)
         BR_Lat = BR_Lat + (Delta_Lat / 4)
         BR_Lon = BR_Lon - (Delta_Lon / 4)
-        UIView32_Map("2.0.1", MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
+        UIView32_Map(OSM_UIVIEW_MAPSERVER_VERSION, MapFilename, pboxFinalMap.Width, pboxFinalMap.Height, TL_Lon, TL_Lat, BR_Lon, BR_Lat, 0)
         wait(200)
         fs = New FileStream(MapFilename, FileMode.Open, FileAccess.Read)
         pboxFinalMap.Image = New Bitmap(Image.FromStream(fs))

@@ -328,16 +328,16 @@ Module mod_AppConfig
         Dim oIniFile As New IniFile(cThisApp.strIniFilePath)
         Dim INI_Section As String = "OpenStreetMap"
 
-        OSM_settings.OSM_URL = oIniFile.GetString(INI_Section, "OSM_URL", "http://tile.openstreetmap.org/")
-        OSM_settings.OSM_LocalPath = oIniFile.GetString(INI_Section, "OSM_LocalPath", "C:\OSMTiles")
+        OSM_settings.OSM_URL = oIniFile.GetString(INI_Section, "OSM_URL", OSM_TILE_SERVER)
+        OSM_settings.OSM_LocalPath = oIniFile.GetString(INI_Section, "OSM_LocalPath", OSM_TILE_ROOTDIR)
 
         OSM_settings.Allow_Mixed = oIniFile.GetBoolean(INI_Section, "FolderAllowMixedFormat", False)
         OSM_settings.Prefer_LeadingZero = oIniFile.GetBoolean(INI_Section, "PreferLeadingZeroFolderFormat", False)
 
 
-        OSM_settings.max_zoom = oIniFile.GetInteger(INI_Section, "Max_Zoom", 13)
-        OSM_settings.min_zoom = oIniFile.GetInteger(INI_Section, "Min_Zoom", 5)
-        OSM_settings.expiration_days = oIniFile.GetInteger(INI_Section, "Expiration_days", 200)
+        OSM_settings.max_zoom = oIniFile.GetInteger(INI_Section, "Max_Zoom", OSM_ZOOM_MAX)
+        OSM_settings.min_zoom = oIniFile.GetInteger(INI_Section, "Min_Zoom", OSM_ZOOM_MIN)
+        OSM_settings.expiration_days = oIniFile.GetInteger(INI_Section, "Expiration_days", OSM_RETENTION_DAYS)
 
         OSM_settings.download_expired_tiles = oIniFile.GetBoolean(INI_Section, "DownloadExpiredTiles", True)
         OSM_settings.download_tiles = oIniFile.GetBoolean(INI_Section, "DownloadTiles", True)
