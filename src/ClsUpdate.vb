@@ -1180,7 +1180,6 @@ Public Class ClsUpdate
         'optional data from online apps_info file. App name is a key.
         'Added field InstallingBeta 
         Dim objIniFile As New IniFile(c_AppInfoFile)
-        Dim strTemp As Boolean
         Dim strSection As String
 
         If c_blnSanityCheck Then
@@ -1192,8 +1191,7 @@ Public Class ClsUpdate
             End If
             With c_AppInfo
                 strSection = "Application_" & .AppName
-                strTemp = objIniFile.GetBoolean(strSection, "InstallingBeta", False)            'don't care if not present
-                .InstallingBeta = strTemp
+                .InstallingBeta = objIniFile.GetBoolean(strSection, "InstallingBeta", False)            'don't care if not present
                 c_InstallingBeta = .InstallingBeta
                 .InstallPath = objIniFile.GetString(strSection, "InstallPath", "")
                 c_URL = objIniFile.GetString(strSection, "UpdateURL", "")

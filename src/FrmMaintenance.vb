@@ -31,7 +31,7 @@ Public Class FrmMaintenance
         TxtLatBottomRight.Text = dblLatBR
         TxtLonBottomRight.Text = dblLonBR
         ' The value must lie within the control's Minimum and Maximum, or setting it throws.
-        NudZoomMin.Value = Int(ZoomMin)
-        NudZoomMax.Value = Int(ZoomMax)
+        NudZoomMin.Value = ZoomMin
+        NudZoomMax.Value = ZoomMax
     End Sub
 End Class

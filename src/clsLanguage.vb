@@ -187,13 +187,8 @@ exit_point:
         ' Every call clears the whole translation table, including the calls Get_languages makes
         ' while listing files, so Translation only ever holds the keys of the file read last.
         ReDim Translation(0)
-        Dim hFile As Integer
-
-        hFile = FreeFile()
         Dim SR As New StreamReader(strFile)
-        Dim linecount As Long          ' file line count
         Dim TranslatorKey As String
-        linecount = 1
         intCount = 0
         Dim Tempstr As String
         While Not SR.EndOfStream
@@ -289,7 +284,6 @@ exit_point:
                     End If
                 End If
             End If
-            linecount = linecount + 1
         End While
         SR.Close()
         Return result

@@ -77,16 +77,11 @@ Public Class frmMap
 
     Private Sub pboxFinalMap_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pboxFinalMap.MouseMove
 
-        Dim pixelx As Integer
-        Dim pixely As Integer
         Dim Lat, Lon As Double
         ' Degrees per pixel. For example, a Delta_Lon of 0.09 over 1266 pixels gives about
         ' 0.000071 degrees per pixel.
         Dim Delta_long As Double = Delta_Lon / get_pboxWidth()
         Dim Delta_latitude As Double = Delta_Lat / get_pboxHeight()
-
-        pixelx = e.X
-        pixely = e.Y
 
         If RubberBand.blnDragging Then
             ' Erase the previous frame before the width and height change; otherwise the old
@@ -114,7 +109,6 @@ Public Class frmMap
             ' = BR_Lat; each pixel higher adds Delta_latitude.
             Lat = BR_Lat + (get_pboxHeight() - e.Y) * Delta_latitude
         End If
-        ToolStripStatusLabel1.Text = " Mouse Lon, Lat = " & Lon & ", " & Lat
         ToolStripStatusLabel1.Text = " Mouse Lon, Lat = " & Lon & ", " & Lat
     End Sub
 

@@ -425,7 +425,6 @@ Optional ByVal Magnify As Integer = 0 _
         Dim intTilesX As Integer
         Dim intTilesY As Integer
 
-        Dim OSM_UIVIEW_MAPSERVER_VERSION_ACCEPTED As String
         Dim bitmap_FromFile As Bitmap
         Dim srcPoints As Rectangle
 
@@ -443,7 +442,6 @@ Optional ByVal Magnify As Integer = 0 _
 
         ' ====== Save parameters to public variables
         ' ----------------------------------
-        OSM_UIVIEW_MAPSERVER_VERSION_ACCEPTED = OSM_UIVIEW_MAPSERVER_VERSION
         intFetchedLocal = 0
         intFetchedServer = 0
         intFetchedNotAvailable = 0
@@ -465,27 +463,23 @@ Optional ByVal Magnify As Integer = 0 _
         ' Check mapserver version
         ' ----------------------------------------------------------------------------------------
 
-        Select Case isUpToDate(version, OSM_UIVIEW_MAPSERVER_VERSION_ACCEPTED)
+        Select Case isUpToDate(version, OSM_UIVIEW_MAPSERVER_VERSION)
             ' isUpToDate returns -1, 0 or 1. A mismatched version only logs or shows a message,
             ' and the map is still built. The MsgBox waits until the user closes it.
             Case -1
-                Log("Version VELSAVIO mapserver too low, please try to install mapserver version " & OSM_UIVIEW_MAPSERVER_VERSION_ACCEPTED, "E")
-                MsgBox("Version VELSAVIO mapserver (" & version & ") too low." & vbNewLine & "please try to install mapserver version " & OSM_UIVIEW_MAPSERVER_VERSION_ACCEPTED, MsgBoxStyle.Exclamation, "VELSAVIO Mapserver version too low")
+                Log("Version VELSAVIO mapserver too low, please try to install mapserver version " & OSM_UIVIEW_MAPSERVER_VERSION, "E")
+                MsgBox("Version VELSAVIO mapserver (" & version & ") too low." & vbNewLine & "please try to install mapserver version " & OSM_UIVIEW_MAPSERVER_VERSION, MsgBoxStyle.Exclamation, "VELSAVIO Mapserver version too low")
             Case 0
-                Log("Version VELSAVIO mapserver is ok : " & OSM_UIVIEW_MAPSERVER_VERSION_ACCEPTED, "I")
+                Log("Version VELSAVIO mapserver is ok : " & OSM_UIVIEW_MAPSERVER_VERSION, "I")
             Case 1
-                Log("Version VELSAVIO mapserver too high, this app is written for mapserver version " & OSM_UIVIEW_MAPSERVER_VERSION_ACCEPTED, "E")
+                Log("Version VELSAVIO mapserver too high, this app is written for mapserver version " & OSM_UIVIEW_MAPSERVER_VERSION, "E")
         End Select
 
         Log("Centre Lat, Lon = " & TL_Lat - (Math.Abs(TL_Lat - BR_Lat)) / 2 & ", " & TL_Lon + (Math.Abs(TL_Lon - BR_Lon)) / 2, "I", 3)
 
         Log("Delta Lat = " & Math.Abs(TL_Lat - BR_Lat), "I", 3)
 
-        If TL_Lon > 0 And BR_Lon < 0 Then
-            Delta_Lon = Math.Abs(TL_Lon - BR_Lon)
-        Else
-            Delta_Lon = Math.Abs(TL_Lon - BR_Lon)
-        End If
+        Delta_Lon = Math.Abs(TL_Lon - BR_Lon)
 
         Delta_Lat = Math.Abs(TL_Lat - BR_Lat)
 
@@ -914,15 +908,10 @@ Optional ByVal Magnify As Integer = 0 _
     ''' </summary>
     Function tiley(ByVal lat As Double, ByVal zoom As Integer) As Integer
 
-        Dim latrad As Double
-        Dim numTiles As Integer
-
         If lat <= -90 Then
             lat = -89.5
         End If
         Try
-            latrad = deg2rad(lat)
-            numTiles = CInt(2 ^ zoom)
             tiley = CInt(Math.Floor((1 - Math.Log(Math.Tan(lat * Math.PI / 180.0) + 1 / Math.Cos(lat * Math.PI / 180.0)) / Math.PI) / 2 * (2 ^ zoom)))
         Catch ex As Exception
             Debug.Print("TileY error, Lat = " & lat & ", zoom = " & zoom & ", error = " & ex.Message)

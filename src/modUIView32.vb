@@ -98,7 +98,7 @@ Module modUIView32
 
             ' FileMode.Create overwrites an existing file of the same name.
             fs = New System.IO.FileStream(strFileName, System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite, System.IO.FileShare.None)
-            Dim sWriter As New System.IO.StreamWriter(CType(fs, System.IO.Stream))
+            Dim sWriter As New System.IO.StreamWriter(fs)
 
             sWriter.WriteLine(strOut)
 
@@ -229,7 +229,7 @@ Module modUIView32
 
         ' The part after the second dot counts hundredths of a minute, so it needs two digits:
         ' "11.59.50N" gives 11 + 59/60 + 50/6000 ≈ 11.9917.
-        dblL = CDbl(intD + (intM / 60) + (intMD / 6000))
+        dblL = intD + (intM / 60) + (intMD / 6000)
 
         'Test on W,E,N,S
         Select Case Microsoft.VisualBasic.Right(strL, 1)

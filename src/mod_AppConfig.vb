@@ -616,12 +616,6 @@ Module mod_AppConfig
             ' cut a part
 
             ' save a part
-            Dim internetUp As Boolean
-            internetUp = System.Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable()
-
-            internetUp = My.Computer.Network.IsAvailable
-            internetUp = Internet()
-
             ' UIView32_Map takes longitude before latitude for each corner. UIView32_INF below
             ' takes latitude first.
             UIView32_Map(commandline.version, _
