@@ -42,20 +42,20 @@ Module ModLogging
     ''' </summary>
     Public Sub Log(ByVal strEventText As String, _
                    Optional ByVal strSeverity As String = "I", _
-                   Optional ByVal strLogLevel As Integer = 1)
+                   Optional ByVal intLogLevel As Integer = 1)
 
         ' E error
         ' W warning
         ' I info
 
-        ' strloglevel  ' 1 worst        do not suppress
-        ' strloglevel  ' 2 less worst   for detailed logging only
-        ' strloglevel  ' 3 irrelevant   for detailed logging only
+        ' intLogLevel  ' 1 worst        do not suppress
+        ' intLogLevel  ' 2 less worst   for detailed logging only
+        ' intLogLevel  ' 3 irrelevant   for detailed logging only
         Dim newfile As Boolean = False
 
 
         Dim LogText As String
-        If strLogLevel > 1 And Not cThisApp.DetailedLogging Then
+        If intLogLevel > 1 And Not cThisApp.DetailedLogging Then
             Exit Sub
         End If
 

@@ -310,29 +310,29 @@ Module Module1
 
     End Sub
     ''' <summary>
-    ''' W32 wins over AppW32, and both over the built-in address.
+    ''' strDownloadSite wins over strAppDownloadSite, and both over the built-in address.
     ''' </summary>
     Public Sub check4update()
 
-        Dim QQ As New clsUpdate()
+        Dim objUpdate As New clsUpdate()
 
-        QQ.AppPath = Windows.Forms.Application.ExecutablePath
-        QQ.Interactive = False
+        objUpdate.AppPath = Windows.Forms.Application.ExecutablePath
+        objUpdate.Interactive = False
 
-        Dim W32 As String = System.Environment.GetEnvironmentVariable("VELSAVIO_DOWNLOAD")
-        Dim AppW32 As String = System.Environment.GetEnvironmentVariable("VELSAVIO_DOWNLOAD_OSMMAPTOOL")
+        Dim strDownloadSite As String = System.Environment.GetEnvironmentVariable("VELSAVIO_DOWNLOAD")
+        Dim strAppDownloadSite As String = System.Environment.GetEnvironmentVariable("VELSAVIO_DOWNLOAD_OSMMAPTOOL")
 
         ' An unset variable yields Nothing, which <> treats as equal to "", so the next choice is
         ' tried.
-        If W32 <> "" Then
-            QQ.DownloadURL = W32
-        ElseIf AppW32 <> "" Then
-            QQ.DownloadURL = AppW32
+        If strDownloadSite <> "" Then
+            objUpdate.DownloadURL = strDownloadSite
+        ElseIf strAppDownloadSite <> "" Then
+            objUpdate.DownloadURL = strAppDownloadSite
         Else
-            QQ.DownloadURL = "https://www.velsavio.nl/downloads/beta"
+            objUpdate.DownloadURL = "https://www.velsavio.nl/downloads/beta"
         End If
 
-        QQ.Process()
+        objUpdate.Process()
 
     End Sub
     ''' <summary>
@@ -340,23 +340,23 @@ Module Module1
     ''' </summary>
     Public Sub check4updateInteractive()
 
-        Dim QQ As New clsUpdate()
+        Dim objUpdate As New clsUpdate()
 
-        QQ.AppPath = Windows.Forms.Application.ExecutablePath
-        QQ.Interactive = True
+        objUpdate.AppPath = Windows.Forms.Application.ExecutablePath
+        objUpdate.Interactive = True
 
-        Dim W32 As String = System.Environment.GetEnvironmentVariable("VELSAVIO_DOWNLOAD")
-        Dim AppW32 As String = System.Environment.GetEnvironmentVariable("VELSAVIO_DOWNLOAD_OSMMAPTOOL")
+        Dim strDownloadSite As String = System.Environment.GetEnvironmentVariable("VELSAVIO_DOWNLOAD")
+        Dim strAppDownloadSite As String = System.Environment.GetEnvironmentVariable("VELSAVIO_DOWNLOAD_OSMMAPTOOL")
 
-        If W32 <> "" Then
-            QQ.DownloadURL = W32
-        ElseIf AppW32 <> "" Then
-            QQ.DownloadURL = AppW32
+        If strDownloadSite <> "" Then
+            objUpdate.DownloadURL = strDownloadSite
+        ElseIf strAppDownloadSite <> "" Then
+            objUpdate.DownloadURL = strAppDownloadSite
         Else
-            QQ.DownloadURL = "https://www.velsavio.nl/downloads/beta"
+            objUpdate.DownloadURL = "https://www.velsavio.nl/downloads/beta"
         End If
 
-        QQ.Process()
+        objUpdate.Process()
 
     End Sub
 End Module

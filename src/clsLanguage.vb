@@ -88,12 +88,12 @@ Public Class ClsLanguage
     ''' This needs at least one language, so it is only valid after Get_languages found a file.
     ''' </summary>
     Public Sub GetLastUsedLanguage()
-        Dim Inifilex As New IniFile(c_AppIniFile)
+        Dim oIniFile As New IniFile(c_AppIniFile)
         Dim strTemp As String = ""
         Dim LastUsed As String
 
         ' check if last language is present in language list
-        LastUsed = Inifilex.GetString("Language", "LastUsed", "")
+        LastUsed = oIniFile.GetString("Language", "LastUsed", "")
 
         If languages IsNot Nothing Then
             For i As Integer = 0 To UBound(languages) - 1
@@ -115,8 +115,8 @@ Public Class ClsLanguage
 
     End Sub
     Public Sub SaveLastUsedLanguage()
-        Dim Inifilex As New IniFile(cThisApp.strIniFilePath)
-        Inifilex.WriteString("Language", "LastUsed", c_CurrentLanguage)
+        Dim oIniFile As New IniFile(cThisApp.strIniFilePath)
+        oIniFile.WriteString("Language", "LastUsed", c_CurrentLanguage)
     End Sub
     Private Function Get_languages() As Boolean
         Dim result As Boolean = True
@@ -405,7 +405,7 @@ exit_point:
 
         Get
             Dim Key As String
-            Dim B4 As Boolean = False            ' show before 4 characters
+            Dim blnWriteLog As Boolean = False
 
             Key = "*" & strKey & "*"
             Dim KeyFound As Integer = -1
@@ -419,7 +419,7 @@ exit_point:
                 ' invalid key value
                 c_LogText = "Invalid translation key used: [" & strKey & "], use one of MENUnnnn, ITEMnnnn, or TEXTnnnn "
                 c_LogSeverity = "E"
-                B4 = True
+                blnWriteLog = True
                 c_NumErrors += 1
             Else
 
@@ -438,7 +438,7 @@ exit_point:
             If KeyFound = -1 Then
                 c_LogText = "Key not found: [" & strKey & "]"
                 c_LogSeverity = "E"
-                B4 = True
+                blnWriteLog = True
                 c_NumErrors += 1
             Else
                 ' A key that exists with empty text returns "* hint on key X". It is logged as
@@ -449,13 +449,13 @@ exit_point:
                     Desc = Get_hints_location(strKey)
                     c_LogText = "Define key " & strKey & ", location : " & Desc & ", description " & Hint & ", default value = " & Key
                     c_LogSeverity = "I"
-                    B4 = True
+                    blnWriteLog = True
                     c_NumErrors += 1
                 End If
 
             End If
 
-            If B4 Then
+            If blnWriteLog Then
                 Log(c_LogSeverity, c_LogText)
 
             End If
@@ -498,7 +498,7 @@ exit_point:
         ' we use itemnumber construction as control related translation
         Dim strKey As String
         Dim KeyFound As Integer = -1
-        Dim B4 As Boolean = False            ' show before 4 characters
+        Dim blnWriteLog As Boolean = False
 
 
         strKey = "Control_" & control.Name
@@ -514,7 +514,7 @@ exit_point:
             ' have a parent.
             c_LogText = "Key not found: [" & strKey & "] " & control.Parent.ToString
             c_LogSeverity = "E"
-            B4 = True
+            blnWriteLog = True
             c_NumErrors += 1
         Else
             ' Empty text leaves the control's designer text as it is.
@@ -524,13 +524,13 @@ exit_point:
             Else
                 c_LogText = "Key is empty : [" & strKey & "]  " & control.Parent.ToString
                 c_LogSeverity = "E"
-                B4 = True
+                blnWriteLog = True
                 c_NumErrors += 1
             End If
 
         End If
 
-        If B4 Then
+        If blnWriteLog Then
             Log(c_LogSeverity, c_LogText)
 
         End If
@@ -539,7 +539,7 @@ exit_point:
         ' we use itemnumber construction as control related translation
         Dim strKey As String
         Dim KeyFound As Integer = -1
-        Dim B4 As Boolean = False            ' show before 4 characters
+        Dim blnWriteLog As Boolean = False
 
 
         strKey = "Menu_" & control.Name
@@ -554,7 +554,7 @@ exit_point:
             ' on a strip.
             c_LogText = "Key not found: [" & strKey & "] " & control.GetCurrentParent.Name
             c_LogSeverity = "E"
-            B4 = True
+            blnWriteLog = True
             c_NumErrors += 1
         Else
             If Translation(KeyFound).Text <> "" Then
@@ -562,13 +562,13 @@ exit_point:
             Else
                 c_LogText = "Key is empty : [" & strKey & "] " & control.GetCurrentParent.Name
                 c_LogSeverity = "E"
-                B4 = True
+                blnWriteLog = True
                 c_NumErrors += 1
             End If
 
         End If
 
-        If B4 Then
+        If blnWriteLog Then
             Log(c_LogSeverity, c_LogText)
 
         End If
@@ -579,7 +579,7 @@ exit_point:
                                       Optional ByVal Text3 As String = "") As String
         Get
             Dim Key As String
-            Dim B4 As Boolean = False            ' show before 4 characters
+            Dim blnWriteLog As Boolean = False
 
 
             Dim KeyFound As Integer = -1
@@ -606,7 +606,7 @@ exit_point:
             If KeyFound = -1 Then
                 c_LogText = "Key not found: [" & strKey & "]"
                 c_LogSeverity = "E"
-                B4 = True
+                blnWriteLog = True
                 c_NumErrors += 1
             Else
                 If Key = "" Then
@@ -615,13 +615,13 @@ exit_point:
                     Desc = Get_hints_location(strKey)
                     c_LogText = "Define key " & strKey & ", location : " & Desc & ", description " & Hint & ", default value = " & Key
                     c_LogSeverity = "I"
-                    B4 = True
+                    blnWriteLog = True
                     c_NumErrors += 1
                 End If
 
             End If
 
-            If B4 Then
+            If blnWriteLog Then
                 Log(c_LogSeverity, c_LogText)
 
             End If

@@ -40,12 +40,12 @@ Public Class frmTiles
         PictureBox1.Height = Height - 70
         Refresh()
 
-        Dim LodeZoom As Integer
+        Dim intZoom As Integer
 
         ' Each zoom level draws into a new bitmap that replaces the previous one in the picture
         ' box.
-        For LodeZoom = ZoomMin To ZoomMax
-            teken(PictureBox1, dblLatTL, dblLonTL, dblLatBR, dblLonBR, LodeZoom)
+        For intZoom = ZoomMin To ZoomMax
+            teken(PictureBox1, dblLatTL, dblLonTL, dblLatBR, dblLonBR, intZoom)
         Next
     End Sub
 

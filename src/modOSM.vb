@@ -426,18 +426,18 @@ Optional ByVal Magnify As Integer = 0 _
         Dim intTilesY As Integer
 
         Dim bitmap_FromFile As Bitmap
-        Dim srcPoints As Rectangle
+        Dim srcRect As Rectangle
 
         Dim misc_font As Font = New Font(FontFamily.GenericSansSerif, 24)
         Dim coord_font As Font = New Font(FontFamily.GenericSansSerif, 10)
         Dim attrib_font As Font = New Font(FontFamily.GenericSansSerif, 6)
 
-        Dim pointF As Drawing.Point
+        Dim pntLabel As Drawing.Point
 
         ' Init variables
         ' --------------------
-        srcPoints = New Rectangle
-        pointF = New Drawing.Point
+        srcRect = New Rectangle
+        pntLabel = New Drawing.Point
 
 
         ' ====== Save parameters to public variables
@@ -534,14 +534,14 @@ Optional ByVal Magnify As Integer = 0 _
         '============================================================
         ' Initiate the variables for box
         '------------------------------------------
-        Dim NN As Double = 99999999.0
-        ' NN, SS, WW and EE start at values beyond any real degree, so the first Min or Max always
-        ' takes the tile value. After both corner tiles are folded in, NN holds the smallest
-        ' latitude (the southern edge of the stitched area), SS the largest (the northern edge),
-        ' WW the western and EE the eastern longitude.
-        Dim SS As Double = -9999999
-        Dim WW As Double = 999999
-        Dim EE As Double = -9999999
+        Dim dblLatMin As Double = 99999999.0
+        ' dblLatMin, dblLatMax, dblLonMin and dblLonMax start at values beyond any real degree, so
+        ' the first Min or Max always takes the tile value. After both corner tiles are folded in,
+        ' dblLatMin holds the smallest latitude (the southern edge of the stitched area), dblLatMax
+        ' the largest (the northern edge), dblLonMin the western and dblLonMax the eastern longitude.
+        Dim dblLatMax As Double = -9999999
+        Dim dblLonMin As Double = 999999
+        Dim dblLonMax As Double = -9999999
 
         ' Tiles at the corners of the map
         '------------------------------------------
@@ -563,11 +563,11 @@ Optional ByVal Magnify As Integer = 0 _
             ",  West = " & BoundingBox.west, "I", 3)
 
         ' gettile_boundingbox overwrites the shared BoundingBox, so each corner's values must be
-        ' folded into NN, SS, WW and EE before the next call.
-        NN = Math.Min(NN, Math.Min(BoundingBox.south, BoundingBox.north))
-        SS = Math.Max(SS, Math.Max(BoundingBox.south, BoundingBox.north))
-        WW = Math.Min(WW, Math.Min(BoundingBox.east, BoundingBox.west))
-        EE = Math.Max(EE, Math.Max(BoundingBox.east, BoundingBox.west))
+        ' folded into dblLatMin, dblLatMax, dblLonMin and dblLonMax before the next call.
+        dblLatMin = Math.Min(dblLatMin, Math.Min(BoundingBox.south, BoundingBox.north))
+        dblLatMax = Math.Max(dblLatMax, Math.Max(BoundingBox.south, BoundingBox.north))
+        dblLonMin = Math.Min(dblLonMin, Math.Min(BoundingBox.east, BoundingBox.west))
+        dblLonMax = Math.Max(dblLonMax, Math.Max(BoundingBox.east, BoundingBox.west))
 
         ' Lat_BR, Long_BR
         '-------------------------------------------- -----
@@ -577,22 +577,22 @@ Optional ByVal Magnify As Integer = 0 _
             ",  East = " & BoundingBox.east & _
             ",  West = " & BoundingBox.west, "I", 3)
 
-        NN = Math.Min(NN, Math.Min(BoundingBox.south, BoundingBox.north))
-        SS = Math.Max(SS, Math.Max(BoundingBox.south, BoundingBox.north))
-        WW = Math.Min(WW, Math.Min(BoundingBox.east, BoundingBox.west))
-        EE = Math.Max(EE, Math.Max(BoundingBox.east, BoundingBox.west))
+        dblLatMin = Math.Min(dblLatMin, Math.Min(BoundingBox.south, BoundingBox.north))
+        dblLatMax = Math.Max(dblLatMax, Math.Max(BoundingBox.south, BoundingBox.north))
+        dblLonMin = Math.Min(dblLonMin, Math.Min(BoundingBox.east, BoundingBox.west))
+        dblLonMax = Math.Max(dblLonMax, Math.Max(BoundingBox.east, BoundingBox.west))
 
         ' Save the entire result map and stitched from the tiles as specified in the following.
         ' Initialize Bitmap and Graphics:
         '------------------------------------------------------------------------------------------
-        Log("TiledMap Lat Min, Max = " & NN & ", " & SS, "I", 3)
-        Log("TiledMap Lon Min, Max = " & WW & ", " & EE, "I", 3)
+        Log("TiledMap Lat Min, Max = " & dblLatMin & ", " & dblLatMax, "I", 3)
+        Log("TiledMap Lon Min, Max = " & dblLonMin & ", " & dblLonMax, "I", 3)
 
         ' One 256 pixel cell per tile, e.g. 3 x 2 tiles gives 768 x 512 pixels.
         Dim bmap_tiledmap_stitch As Bitmap = New Bitmap(256 * intTilesX, 256 * intTilesY)
         gr_stitch = Graphics.FromImage(bmap_tiledmap_stitch)
 
-        Dim LL1 As String
+        Dim strLabel As String
 
         ' Reset here so each map request starts again at the 200 msec wait.
         intDownloadedTilesPerRequest = 0
@@ -628,27 +628,27 @@ Optional ByVal Magnify As Integer = 0 _
                 ' Show tile info
                 '  ----------------------------------------------------
                 If cThisApp.blnDebug Then
-                    srcPoints.X = (Math.Abs(intTileX - intTile_TL_X)) * 256
-                    srcPoints.Y = (Math.Abs(intTileY - intTile_TL_Y)) * 256
-                    srcPoints.Width = 256
-                    srcPoints.Height = 256
-                    gr_stitch.DrawRectangle(Pens.OrangeRed, srcPoints)
+                    srcRect.X = (Math.Abs(intTileX - intTile_TL_X)) * 256
+                    srcRect.Y = (Math.Abs(intTileY - intTile_TL_Y)) * 256
+                    srcRect.Width = 256
+                    srcRect.Height = 256
+                    gr_stitch.DrawRectangle(Pens.OrangeRed, srcRect)
 
-                    pointF.X = (Math.Abs(intTileX - intTile_TL_X)) * 256
-                    pointF.Y = (Math.Abs(intTileY - intTile_TL_Y)) * 256
+                    pntLabel.X = (Math.Abs(intTileX - intTile_TL_X)) * 256
+                    pntLabel.Y = (Math.Abs(intTileY - intTile_TL_Y)) * 256
 
-                    LL1 = "Tile " & zoom_OSM & "/" & intTileX & "/" & intTileY
-                    gr_stitch.DrawString(LL1, coord_font, Brushes.Black, pointF)
+                    strLabel = "Tile " & zoom_OSM & "/" & intTileX & "/" & intTileY
+                    gr_stitch.DrawString(strLabel, coord_font, Brushes.Black, pntLabel)
 
-                    pointF.X = (Math.Abs(intTileX - intTile_TL_X)) * 256
-                    pointF.Y = (Math.Abs(intTileY - intTile_TL_Y)) * 256 + 15
-                    LL1 = TileInfo.StatusText
-                    gr_stitch.DrawString(LL1, coord_font, Brushes.Black, pointF)
+                    pntLabel.X = (Math.Abs(intTileX - intTile_TL_X)) * 256
+                    pntLabel.Y = (Math.Abs(intTileY - intTile_TL_Y)) * 256 + 15
+                    strLabel = TileInfo.StatusText
+                    gr_stitch.DrawString(strLabel, coord_font, Brushes.Black, pntLabel)
 
-                    pointF.X = (Math.Abs(intTileX - intTile_TL_X)) * 256
-                    pointF.Y = (Math.Abs(intTileY - intTile_TL_Y)) * 256 + 30
-                    LL1 = "fetched in " & TileInfo.DownloadSeconds & " seconds."
-                    gr_stitch.DrawString(LL1, coord_font, Brushes.Black, pointF)
+                    pntLabel.X = (Math.Abs(intTileX - intTile_TL_X)) * 256
+                    pntLabel.Y = (Math.Abs(intTileY - intTile_TL_Y)) * 256 + 30
+                    strLabel = "fetched in " & TileInfo.DownloadSeconds & " seconds."
+                    gr_stitch.DrawString(strLabel, coord_font, Brushes.Black, pntLabel)
                 End If
             Next
         Next
@@ -667,34 +667,34 @@ Optional ByVal Magnify As Integer = 0 _
 
         ' Example: 4 tiles at zoom 9 span 4 * 360/512 = 2.8125 degrees, so 1024 / 2.8125 = 364.1
         ' pixels per degree.
-        pix_per_degree_hor = intTilesX * 256 / (EE - WW)
-        pix_per_degree_ver = intTilesY * 256 / (SS - NN)
+        pix_per_degree_hor = intTilesX * 256 / (dblLonMax - dblLonMin)
+        pix_per_degree_ver = intTilesY * 256 / (dblLatMax - dblLatMin)
 
-        ' In the normal west-to-east case the crop offset is measured from the western edge WW.
-        ' Latitude is normally north-to-south, so the offset is measured down from the northern
-        ' edge SS.
+        ' In the normal west-to-east case the crop offset is measured from the western edge
+        ' dblLonMin. Latitude is normally north-to-south, so the offset is measured down from the
+        ' northern edge dblLatMax.
         If Lon_TL < Lon_BR Then
-            pix_TL_X = CInt((Lon_TL - WW) * pix_per_degree_hor)
+            pix_TL_X = CInt((Lon_TL - dblLonMin) * pix_per_degree_hor)
         Else
-            pix_TL_X = CInt((EE - Lon_TL) * pix_per_degree_hor)
+            pix_TL_X = CInt((dblLonMax - Lon_TL) * pix_per_degree_hor)
         End If
         wid_BR = CInt(Math.Abs(Lon_BR - Lon_TL) * pix_per_degree_hor)
         If Lat_TL < Lat_BR Then
-            pix_TL_Y = CInt((Lat_TL - NN) * pix_per_degree_ver)
+            pix_TL_Y = CInt((Lat_TL - dblLatMin) * pix_per_degree_ver)
         Else
-            pix_TL_Y = CInt((SS - Lat_TL) * pix_per_degree_ver)
+            pix_TL_Y = CInt((dblLatMax - Lat_TL) * pix_per_degree_ver)
 
         End If
         hgt_BR = CInt(Math.Abs(Lat_BR - Lat_TL) * pix_per_degree_ver)
-        ' srcPoints held the last debug tile rectangle, and all four fields are overwritten here.
-        srcPoints.X = pix_TL_X
-        srcPoints.Y = pix_TL_Y
-        srcPoints.Width = Math.Abs(wid_BR)
-        srcPoints.Height = Math.Abs(hgt_BR)
+        ' srcRect held the last debug tile rectangle, and all four fields are overwritten here.
+        srcRect.X = pix_TL_X
+        srcRect.Y = pix_TL_Y
+        srcRect.Width = Math.Abs(wid_BR)
+        srcRect.Height = Math.Abs(hgt_BR)
 
 
         If cThisApp.blnDebug Then
-            gr_stitch.DrawRectangle(Pens.Red, srcPoints)
+            gr_stitch.DrawRectangle(Pens.Red, srcRect)
 
             pnt_TL = New Point(pix_TL_X, pix_TL_Y)
             pnt_BR = New Point(pix_TL_X + Math.Abs(wid_BR), pix_TL_Y + Math.Abs(hgt_BR))
@@ -706,19 +706,19 @@ Optional ByVal Magnify As Integer = 0 _
             gr_stitch.DrawLine(Pens.Blue, pnt_TL, pnt_BR)
         End If
         '-------------------------------------------
-        pointF.X = pix_TL_X + 5
+        pntLabel.X = pix_TL_X + 5
         ' The attribution is drawn 5 pixels inside the crop's top-left corner so it survives the
         ' crop. It is then scaled along with the map.
-        pointF.Y = pix_TL_Y + 5
-        LL1 = "Maps by  " & cThisApp.strTitle & " , map data OpenStreetMap"
-        gr_stitch.DrawString(LL1, attrib_font, Brushes.Gray, pointF)
+        pntLabel.Y = pix_TL_Y + 5
+        strLabel = "Maps by  " & cThisApp.strTitle & " , map data OpenStreetMap"
+        gr_stitch.DrawString(strLabel, attrib_font, Brushes.Gray, pntLabel)
 
-        pointF.X = pix_TL_X + Math.Abs(wid_BR) / 8
-        pointF.Y = pix_TL_Y + Math.Abs(hgt_BR) / 8
-        gr_stitch.DrawString("Beta Test SydaLin VELSAVIO", misc_font, Brushes.Blue, pointF)
-        pointF.X = pix_TL_X + Math.Abs(wid_BR) / 2
-        pointF.Y = pix_TL_Y + (Math.Abs(hgt_BR) / 8) * 5
-        gr_stitch.DrawString("Beta Test SydaLin VELSAVIO", misc_font, Brushes.Blue, pointF)
+        pntLabel.X = pix_TL_X + Math.Abs(wid_BR) / 8
+        pntLabel.Y = pix_TL_Y + Math.Abs(hgt_BR) / 8
+        gr_stitch.DrawString("Beta Test SydaLin VELSAVIO", misc_font, Brushes.Blue, pntLabel)
+        pntLabel.X = pix_TL_X + Math.Abs(wid_BR) / 2
+        pntLabel.Y = pix_TL_Y + (Math.Abs(hgt_BR) / 8) * 5
+        gr_stitch.DrawString("Beta Test SydaLin VELSAVIO", misc_font, Brushes.Blue, pntLabel)
 
         ' The drawing surface is released before the stitched bitmap is used as a source below.
         gr_stitch.Dispose()
@@ -737,7 +737,7 @@ Optional ByVal Magnify As Integer = 0 _
         gr_draw_rot.DrawImage( _
             bmap_tiledmap_stitch, _
             gRect, _
-            srcPoints, _
+            srcRect, _
             gUnits)
         gr_draw_rot.Dispose()
         Try

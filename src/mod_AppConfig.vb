@@ -115,15 +115,15 @@ Module mod_AppConfig
 
         Debug.Print("Language list : " & m_Lang.LanguageList)
         ' make the language menu
-        Dim Split() As String
+        Dim LanguageNames() As String
 
         ' Entries are not trimmed. "en, nl" yields " nl" with a leading space, and that string
         ' must then match the INI value and the menu item Name exactly.
-        Split = Microsoft.VisualBasic.Strings.Split(m_Lang.LanguageList, ",")
+        LanguageNames = Microsoft.VisualBasic.Strings.Split(m_Lang.LanguageList, ",")
 
         ' build the menu
         Dim MyMenuItem As ToolStripMenuItem
-        For Each Lang As String In Split
+        For Each Lang As String In LanguageNames
 
             Debug.Print("Lang : " & Lang & ".")
             ' Name and Text both hold the language string. The check loop compares Name with
@@ -180,10 +180,10 @@ Module mod_AppConfig
     ''' this item stays checked, and the form is translated again.
     ''' </summary>
     Private Sub MyMenuItems_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim str As ToolStripMenuItem
-        str = CType(sender, ToolStripMenuItem)
-        Debug.Print("Menu item : " & str.Text)
-        Select Case str.Text
+        Dim ClickedItem As ToolStripMenuItem
+        ClickedItem = CType(sender, ToolStripMenuItem)
+        Debug.Print("Menu item : " & ClickedItem.Text)
+        Select Case ClickedItem.Text
             Case "Menu1"
                 MessageBox.Show("Menu1 was clicked")
 
@@ -194,7 +194,7 @@ Module mod_AppConfig
 
         ' selected language is in m_lang.language default .\language\def\en.txt
 
-        m_Lang.language = str.Text
+        m_Lang.language = ClickedItem.Text
 
         ' Written at once, so the language choice persists without pressing Save Settings.
         IniWriteLanguage()
@@ -203,7 +203,7 @@ Module mod_AppConfig
             SubItem2.CheckState = CheckState.Unchecked
         Next
 
-        str.CheckState = CheckState.Checked
+        ClickedItem.CheckState = CheckState.Checked
         do_translate()
 
     End Sub
@@ -281,8 +281,8 @@ Module mod_AppConfig
     ''' </summary>
     Public Sub IniReadLanguage()
         Dim oIniFile As New IniFile(cThisApp.strIniFilePath)
-        Dim OnefileName As String
-        Dim Split() As String
+        Dim OneLanguage As String
+        Dim LanguageNames() As String
         Dim langFound As String = ""
         '------------------------------------------------------------------------------------
         ' get the settings
@@ -297,11 +297,11 @@ Module mod_AppConfig
         '   .\language\<lang>.txt
 
 
-        Split = Microsoft.VisualBasic.Strings.Split(m_Lang.LanguageList, ",")
+        LanguageNames = Microsoft.VisualBasic.Strings.Split(m_Lang.LanguageList, ",")
 
-        For Each OnefileName In Split
-            If OnefileName = langfromini Then
-                langFound = OnefileName
+        For Each OneLanguage In LanguageNames
+            If OneLanguage = langfromini Then
+                langFound = OneLanguage
                 Exit For
             End If
         Next
@@ -409,21 +409,21 @@ Module mod_AppConfig
     Public Function usage() As String
 
 
-        Dim ss As String = "&"
-        Dim strapc As String = "UIView32Mapserver" & _
-            ss & "version=2.0.1" & _
-            ss & "filename=c:\temp\b.gif" & _
-            ss & "width=600" & _
-            ss & "height=400" & _
-            ss & "lat1=52.0" & _
-            ss & "lon1=4" & _
-            ss & "lat2=51.5" & _
-            ss & "lon2=5.0"
+        Dim strSeparator As String = "&"
+        Dim strExample As String = "UIView32Mapserver" & _
+            strSeparator & "version=2.0.1" & _
+            strSeparator & "filename=c:\temp\b.gif" & _
+            strSeparator & "width=600" & _
+            strSeparator & "height=400" & _
+            strSeparator & "lat1=52.0" & _
+            strSeparator & "lon1=4" & _
+            strSeparator & "lat2=51.5" & _
+            strSeparator & "lon2=5.0"
 
 
         Return "Usage:" & vbNewLine & _
         cThisApp.strApplication & "<client-app> <param1=value> <param2=value> ..." & vbNewLine & vbNewLine & _
-        "Example:" & vbNewLine & strapc
+        "Example:" & vbNewLine & strExample
 
     End Function
 
@@ -458,25 +458,25 @@ Module mod_AppConfig
     ''' name=value pairs. False means an empty command line or an unknown client.
     ''' </summary>
     Public Function validate_commandline() As Boolean
-        Dim tempstring As String
+        Dim strErrors As String
 
 
-        Dim ss As String = "&"
+        Dim strSeparator As String = "&"
 
 
-        Dim strapc As String = Command()
-        Dim OneParameter() As String
-        OneParameter = strapc.Split(ss.ToCharArray())
-        tempstring = ""
+        Dim strCommand As String = Command()
+        Dim Parameters() As String
+        Parameters = strCommand.Split(strSeparator.ToCharArray())
+        strErrors = ""
         ' the command line with parameters ( + myapp.exe ) including commas or quotes
-        ModLogging.Log(" command string = " & strapc, "I", 1)
+        ModLogging.Log(" command string = " & strCommand, "I", 1)
 
 
         ' No arguments means there is no client request to handle.
-        If strapc = "" Then Return False
+        If strCommand = "" Then Return False
 
         ' The client name comparison is case-insensitive, so "uiview32MAPSERVER" is accepted.
-        Select Case UCase(OneParameter(0))
+        Select Case UCase(Parameters(0))
 
             Case UCase("UIView32mapserver")
                 ' we do have to handle this one
@@ -484,9 +484,9 @@ Module mod_AppConfig
 
 
             Case Else
-                ModLogging.Log("Unknown client app , got  : " & strapc, "E", 1)
+                ModLogging.Log("Unknown client app , got  : " & strCommand, "E", 1)
 
-                MsgBox("Unknown client app , got  : " & strapc & vbNewLine & usage(), MsgBoxStyle.Critical, cThisApp.strApplication & " commandline error(s)")
+                MsgBox("Unknown client app , got  : " & strCommand & vbNewLine & usage(), MsgBoxStyle.Critical, cThisApp.strApplication & " commandline error(s)")
 
                 Return False
 
@@ -494,10 +494,10 @@ Module mod_AppConfig
 
         ' Ten tokens means the client name plus nine pairs. Any other count ends the process
         ' through End after the message.
-        If OneParameter.Count <> 10 Then
-            ModLogging.Log("Missing parameter(s) , got this : " & strapc & " please be sure you run the latest version of the UIView32 mapserver", "E", 1)
+        If Parameters.Count <> 10 Then
+            ModLogging.Log("Missing parameter(s) , got this : " & strCommand & " please be sure you run the latest version of the UIView32 mapserver", "E", 1)
 
-            MsgBox("missing parameter(s) , got this : " & vbNewLine & strapc & _
+            MsgBox("missing parameter(s) , got this : " & vbNewLine & strCommand & _
                    vbNewLine & vbNewLine & _
                    usage() & _
                    vbNewLine & vbNewLine & _
@@ -508,23 +508,23 @@ Module mod_AppConfig
 
         ' VB arrays take an upper bound, so these hold Count + 1 slots. Index 0 is never used
         ' because the loop starts at 1.
-        Dim testarray(OneParameter.Count) As String
-        Dim paramvalue(OneParameter.Count) As String
+        Dim paramname(Parameters.Count) As String
+        Dim paramvalue(Parameters.Count) As String
 
-        For I = 1 To OneParameter.Count - 1
+        For I = 1 To Parameters.Count - 1
             Dim index As Integer
             ' Splits at the first "=" only. "filename=c:\a=b.gif" gives the name "filename" and
             ' the value "c:\a=b.gif".
-            index = InStr(OneParameter(I), "=")
+            index = InStr(Parameters(I), "=")
             If index > 0 Then
-                paramvalue(I) = Mid(OneParameter(I), index + 1)
-                testarray(I) = Mid(OneParameter(I), 1, index - 1)
-                ModLogging.Log("arg " & CStr(I) & " : " & testarray(I) & " = " & paramvalue(I), "I", 3)
+                paramvalue(I) = Mid(Parameters(I), index + 1)
+                paramname(I) = Mid(Parameters(I), 1, index - 1)
+                ModLogging.Log("arg " & CStr(I) & " : " & paramname(I) & " = " & paramvalue(I), "I", 3)
 
                 ' Parameter names are case-sensitive here, unlike the client name. A repeated name
                 ' overwrites the earlier value.
                 Try
-                Select Case testarray(I)
+                Select Case paramname(I)
                     Case "version"
                         commandline.version = paramvalue(I)
 
@@ -540,7 +540,7 @@ Module mod_AppConfig
 
                             commandline.filename_present = True
                         Else
-                            tempstring = tempstring & "Parameter filename : Folder " & IO.Path.GetDirectoryName(commandline.filename) & " does not exist."
+                            strErrors = strErrors & "Parameter filename : Folder " & IO.Path.GetDirectoryName(commandline.filename) & " does not exist."
                             validate_commandline = False
                         End If
 
@@ -577,18 +577,18 @@ Module mod_AppConfig
                         commandline.magnify_present = True
 
                     Case Else
-                        tempstring = tempstring & " unknown parameter " & testarray(I)
+                        strErrors = strErrors & " unknown parameter " & paramname(I)
                         validate_commandline = False
 
                 End Select
                 Catch ex As Exception
                     ' An empty value is reported below.
-                    If paramvalue(I) <> "" Then tempstring = tempstring & " invalid value for parameter " & testarray(I)
+                    If paramvalue(I) <> "" Then strErrors = strErrors & " invalid value for parameter " & paramname(I)
                     validate_commandline = False
                 End Try
 
                 If paramvalue(I) = "" Then
-                    tempstring = tempstring & " missing value for parameter " & testarray(I)
+                    strErrors = strErrors & " missing value for parameter " & paramname(I)
                     validate_commandline = False
                 Else
 
@@ -596,7 +596,7 @@ Module mod_AppConfig
             Else    ' no = 
                 ' The token has no "=", so no name was stored for it and the message ends without
                 ' one.
-                tempstring = tempstring & " missing value for parameter " & testarray(I)
+                strErrors = strErrors & " missing value for parameter " & paramname(I)
                 validate_commandline = False
             End If
 
@@ -631,12 +631,12 @@ Module mod_AppConfig
 
 
         Else
-            If tempstring <> "" Then
-                ModLogging.Log("Commandline Error : " & tempstring, "E", 1)
+            If strErrors <> "" Then
+                ModLogging.Log("Commandline Error : " & strErrors, "E", 1)
 
-                MsgBox(tempstring & vbNewLine & usage(), MsgBoxStyle.Critical, cThisApp.strApplication & " commandline error(s)")
+                MsgBox(strErrors & vbNewLine & usage(), MsgBoxStyle.Critical, cThisApp.strApplication & " commandline error(s)")
             Else
-                ModLogging.Log("Missing parameter value : " & tempstring, "E", 1)
+                ModLogging.Log("Missing parameter value : " & strErrors, "E", 1)
 
                 MsgBox("missing arguments. " & vbNewLine & usage(), MsgBoxStyle.Critical, cThisApp.strApplication & " commandline error(s)")
             End If

@@ -85,12 +85,12 @@ Public Class UpdateTests
         ' The program is installed in a folder whose name has spaces.
         Dim strApp As String = Path.Combine(Directory.CreateDirectory(Path.Combine(NewTempFolder(), "a folder with spaces")).FullName, "OSM_Maptool.exe")
         File.Copy(Path.Combine(AppFolder, "OSM_Maptool.exe"), strApp)
-        Dim QQ As New ClsUpdate() With {.AppPath = strApp, .Interactive = False, .DownloadURL = "http://127.0.0.1:" & Port & "/downloads/beta"}
-        QQ.Process()
+        Dim objUpdate As New ClsUpdate() With {.AppPath = strApp, .Interactive = False, .DownloadURL = "http://127.0.0.1:" & Port & "/downloads/beta"}
+        objUpdate.Process()
         Assert.True(Requested("update_info3.txt"))
         Assert.Equal(blnInstall, Requested("installer.exe"))
-        Assert.Equal(blnInstall, QQ.UpdateAvailable)
-        Assert.StartsWith(strError, QQ.ErrorMessage)
+        Assert.Equal(blnInstall, objUpdate.UpdateAvailable)
+        Assert.StartsWith(strError, objUpdate.ErrorMessage)
         If blnInstall Then
             Dim sw As Stopwatch = Stopwatch.StartNew()
             Do Until File.Exists(InstallerLog) OrElse sw.ElapsedMilliseconds > 10000
@@ -103,12 +103,12 @@ Public Class UpdateTests
     <Fact>
     Public Sub FailedInstallerDownloadStartsNoEarlierInstaller()
         PublishVersion("9.0.0.1")
-        Dim QQ As New ClsUpdate() With {.AppPath = Path.Combine(AppFolder, "OSM_Maptool.exe"), .Interactive = False, .DownloadURL = "http://127.0.0.1:" & Port & "/downloads/beta"}
-        File.Copy(Path.Combine(AppFolder, "installer.exe"), QQ.InstallerPath, True)
+        Dim objUpdate As New ClsUpdate() With {.AppPath = Path.Combine(AppFolder, "OSM_Maptool.exe"), .Interactive = False, .DownloadURL = "http://127.0.0.1:" & Port & "/downloads/beta"}
+        File.Copy(Path.Combine(AppFolder, "installer.exe"), objUpdate.InstallerPath, True)
         ' The installer of an earlier update is still open, so the new one can't be written.
         Dim strSeen As String
-        Using fs As New FileStream(QQ.InstallerPath, FileMode.Open, FileAccess.Read, FileShare.Read)
-            strSeen = AnswerDialog("OK", Sub() QQ.Process())
+        Using fs As New FileStream(objUpdate.InstallerPath, FileMode.Open, FileAccess.Read, FileShare.Read)
+            strSeen = AnswerDialog("OK", Sub() objUpdate.Process())
         End Using
         Assert.Contains("An error occurred (1)", strSeen)
         ' Nothing is started after it (here the failed download emptied the old file, so a start
@@ -140,11 +140,11 @@ Public Class UpdateTests
     <Fact>
     Public Sub CheckIsRequiredOnlyOnceTheIntervalHasPassed()
         Dim strIni As String = Path.Combine(SiteFolder, "updater.ini")
-        Dim QQ As New ClsUpdate() With {.UpdaterINIfile = strIni}
+        Dim objUpdate As New ClsUpdate() With {.UpdaterINIfile = strIni}
         Dim strLastChecked As String = "LastChecked=" & DateDiff("s", CDate("1/1/1970"), Now.AddDays(-8)) & vbLf
         File.WriteAllText(strIni, "[SETUP]" & vbLf & "CheckInterval=1 month" & vbLf & strLastChecked)
-        Assert.False(QQ.UpdateCheckRequired)
+        Assert.False(objUpdate.UpdateCheckRequired)
         File.WriteAllText(strIni, "[SETUP]" & vbLf & strLastChecked)
-        Assert.True(QQ.UpdateCheckRequired)
+        Assert.True(objUpdate.UpdateCheckRequired)
     End Sub
 End Class
