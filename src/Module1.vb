@@ -75,7 +75,6 @@ Module Module1
     ''' Version pairs not listed, such as 6.3 or a major of 10, keep the name "Unknown".
     ''' </summary>
     Public Function GetOSName() As String
-        Dim id As System.PlatformID = Nothing
         Dim name As String = "Unknown"
 
         ' ----- Determine the platform.
@@ -140,7 +139,7 @@ Module Module1
 
     Public Function GetOSVersion() As String
 
-        Dim version As String = System.Environment.OSVersion.VersionString
+        Dim version As String
         Dim intPlatformID As Integer = Nothing
 
         ' 0 - Win32S

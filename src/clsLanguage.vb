@@ -587,10 +587,7 @@ exit_point:
             Dim Hint As String
             Dim intLow As Integer
             Dim strTemp As String
-            Dim keyPrefix As String = ""
 
-
-            strKey = keyPrefix & strKey
 
             If Translation IsNot Nothing Then
                 KeyFound = LookupKey(strKey)

@@ -165,7 +165,7 @@ Public Class frmMap
                 Debug.Print("Mouse Up TL x1, y1  = " & RubberBand.X_start & ", " & RubberBand.Y_start & "     ,  RB x2, y2 =  " & RubberBand.X_end & ", " & RubberBand.Y_end)
                 Debug.Print("        TL lon, lay= " & map_X_to_Lon(TL_Lon, BR_Lon, RubberBand.X_start) & ", " & map_Y_to_Lat(TL_Lat, BR_Lat, RubberBand.Y_start) & vbCrLf & "    , RB lon, lat = " & map_X_to_Lon(TL_Lon, BR_Lon, RubberBand.X_end) & ", " & map_Y_to_Lat(TL_Lat, BR_Lat, RubberBand.Y_end))
 
-                strs = {"TL lon, lay= ", map_X_to_Lon(TL_Lon, BR_Lon, RubberBand.X_start), ", ", map_Y_to_Lat(TL_Lat, BR_Lat, RubberBand.Y_start), Chr(13) & Chr(10), "    , RB lon, lat = ", _
+                strs = {"TL lon, lay= ", map_X_to_Lon(TL_Lon, BR_Lon, RubberBand.X_start), ", ", map_Y_to_Lat(TL_Lat, BR_Lat, RubberBand.Y_start), vbCrLf, "    , RB lon, lat = ", _
                                          map_X_to_Lon(TL_Lon, BR_Lon, RubberBand.X_end), ", ", map_Y_to_Lat(TL_Lat, BR_Lat, RubberBand.Y_end)}
                 MsgBox(String.Concat(strs), MsgBoxStyle.Information, "New map info")
 
